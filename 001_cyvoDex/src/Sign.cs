@@ -1,0 +1,514 @@
+using System;
+using System.Collections.Generic;
+using System.Text;
+using iTextSharp.text.pdf;
+using System.Security.Cryptography;
+using System.Security.Cryptography.X509Certificates;
+using System.Security;
+using System.Security.AccessControl;
+using Org.BouncyCastle.X509;
+using cyvoDex.brasatia;
+using System.Linq;
+using System.IO;
+
+namespace cyvoDex
+{
+    public class Sign
+    {
+        private bool licenseok = false;
+        private string path = Path.GetPathRoot(Environment.SystemDirectory) + @"Temp\brasatia\DSC\";
+        private string comp = "";
+
+        public Sign()
+        {
+
+        }
+
+        private void PDF(string s)
+        {
+            if (File.Exists(path + "LOG"))
+            {
+                if (!Directory.Exists(path + "LOG\\PDF"))
+                {
+                    Directory.CreateDirectory(path + "LOG\\PDF");
+                }
+                File.AppendAllText(path + "LOG\\PDF\\log(" + DateTime.Now.ToString("MMM-dd-yyyy") + ").txt", DateTime.Now + ": " + s + Environment.NewLine);
+            }
+        }
+
+        private static string Decrypt(string cipherText, string passPhrase)
+        {
+            byte[] cipherTextBytes0 = Convert.FromBase64String(cipherText);
+            byte[] saltStringBytes = cipherTextBytes0.Take(32).ToArray();
+            byte[] ivStringBytes = cipherTextBytes0.Skip(32).Take(16).ToArray();
+            byte[] cipherTextBytes = cipherTextBytes0.Skip(48).Take(cipherTextBytes0.Length - 48).ToArray();
+            using (var password = new Rfc2898DeriveBytes(passPhrase, saltStringBytes, 1000))
+            {
+                var keyBytes = password.GetBytes(32);
+                using (var symmetricKey = new RijndaelManaged())
+                {
+                    symmetricKey.BlockSize = 128;
+                    symmetricKey.Mode = CipherMode.CBC;
+                    symmetricKey.Padding = PaddingMode.PKCS7;
+                    using (var decryptor = symmetricKey.CreateDecryptor(keyBytes, ivStringBytes))
+                    {
+                        using (var memoryStream = new MemoryStream(cipherTextBytes))
+                        {
+                            using (var cryptoStream = new CryptoStream(memoryStream, decryptor, CryptoStreamMode.Read))
+                            {
+                                byte[] plainTextBytes = new byte[cipherTextBytes.Length];
+
+                                int decryptedByteCount = cryptoStream.Read(plainTextBytes, 0, plainTextBytes.Length);
+                                memoryStream.Close();
+                                cryptoStream.Close();
+                                return Encoding.UTF8.GetString(plainTextBytes, 0, decryptedByteCount);
+                            }
+                        }
+                    }
+                }
+            }
+        }
+
+        public bool checkLicense()
+        {
+
+            if (!licenseok)
+            {
+                if (File.Exists(path + "license.dat") == true)
+                {
+                    string[] files = File.ReadAllLines(path + "license.dat");
+                    if (files[0].ToUpper() == "LOG")
+                    {
+                        string subKey = @"Software\brasatia";
+                        try
+                        {
+                            if (Microsoft.Win32.Registry.CurrentUser.OpenSubKey(subKey) == null)
+                            {
+                                licenseok = false;
+                            }
+                            else
+                            {
+                                string date = Decrypt(Microsoft.Win32.Registry.CurrentUser.OpenSubKey(subKey, false).GetValue("MyKey").ToString(), "<passphrase>");
+                                date = Convert.ToString(date.ToInt() - date.Substring(0, 4).ToInt());
+                                TimeSpan aa = DateTime.Now.Subtract(new DateTime(date.Substring(0, 4).ToInt(), date.Substring(4, 2).ToInt(), date.Substring(6, 2).ToInt()));
+                                if (aa.TotalDays > 180)
+                                    licenseok = false;
+                                else
+                                {
+                                    licenseok = true;
+                                }
+                            }
+                        }
+                        catch
+                        {
+                        }
+                    }
+                    else
+                    {
+                        string st = File.ReadAllText(Path.Combine("license.key"));
+
+                        comp = files[0].ToString();
+
+                        RegIn.LicenseInfo x = new RegIn.LicenseInfo();
+                        if (x.IsAuthentic(files[1].Split(':')[0], files[2].Split(':')[0], files[3].Split(':')[0], st, files[1].Split(':')[1], files[2].Split(':')[1], files[3].Split(':')[1], true))
+                        {
+                            licenseok = true;
+                        }
+                    }
+                }
+            }
+            return licenseok;
+        }
+
+        public string[] LoadCertificateStr()
+        {
+            var Listchk = new List<string>();
+
+            X509Store certificateStore = new X509Store(StoreName.My, StoreLocation.CurrentUser);
+            certificateStore.Open(OpenFlags.ReadOnly);
+            X509Certificate2Enumerator certificateEnumerator = certificateStore.Certificates.GetEnumerator();
+            while (certificateEnumerator.MoveNext())
+            {
+                X509Certificate2 certificate = certificateEnumerator.Current;
+
+                if (certificate.HasPrivateKey)
+                {
+                    if (DateTime.Compare(certificate.NotAfter, DateTime.Now) > 0)
+                    {
+                        try
+                        {
+                            if (((RSACryptoServiceProvider)certificate.PrivateKey).CspKeyContainerInfo.HardwareDevice)
+                            {
+                                Org.BouncyCastle.X509.X509CertificateParser cp = new X509CertificateParser();
+                                Org.BouncyCastle.X509.X509Certificate[] chain1 = new Org.BouncyCastle.X509.X509Certificate[] { cp.ReadCertificate(certificate.RawData) };
+                                string UANS = certificate.GetNameInfo(X509NameType.UpnName, false);
+
+                                Listchk.Add(UANS + " -> " + certificate.Thumbprint);
+
+                            }
+                        }
+                        catch
+                        {
+                        }
+
+                    }
+                }
+            }
+            var arr = Listchk.ToArray();
+            certificateStore.Close();
+            return arr;
+        }
+
+        public Response checkPIN(string srNo, string pin)
+        {
+            Response resp = (Response)Activator.CreateInstance(typeof(Response));
+            try
+            {
+                X509Store certificateStore = new X509Store(StoreName.My, StoreLocation.CurrentUser);
+                certificateStore.Open(OpenFlags.ReadOnly | OpenFlags.OpenExistingOnly);
+                PDF("checkPIN A");
+
+                X509Certificate2Collection col1 = certificateStore.Certificates.Find(X509FindType.FindByThumbprint, srNo, false);
+                PDF("checkPIN Count=>" + col1.Count);
+                X509Certificate2 pk = null;
+                if (col1.Count == 0)
+                {
+                    resp.Error_Detail = "No certificate Found";
+                    resp.Result = false;
+                    return resp;
+                }
+                else
+                {
+                    if (col1.Count > 0)
+                    {
+                        X509Certificate2Enumerator enumerator = col1.GetEnumerator();
+                        bool moveNext = enumerator.MoveNext();
+                        X509Certificate2 current2 = enumerator.Current;
+                        pk = current2;
+                    }
+                }
+                PDF("checkPIN A0");
+
+
+
+                PDF("checkPIN A05");
+                SecureString SpinPin;
+                SpinPin = SecStringMake(pin);
+
+                PDF("checkPIN A1");
+                RSACryptoServiceProvider rsaProvider = (RSACryptoServiceProvider)pk.PrivateKey;
+                PDF("checkPIN A2");
+                CspParameters csp = new CspParameters(rsaProvider.CspKeyContainerInfo.ProviderType, rsaProvider.CspKeyContainerInfo.ProviderName, rsaProvider.CspKeyContainerInfo.KeyContainerName, new CryptoKeySecurity(), SpinPin);
+                try
+                {
+                    PDF("checkPIN A3");
+                    RSACryptoServiceProvider rsaProvider1 = new RSACryptoServiceProvider(csp);
+                    resp.Result = true;
+                }
+                catch (Exception ex)
+                {
+                    resp.Error_Detail = ex.Message;
+                    resp.Result = false;
+                    return resp;
+                }
+            }
+            catch (Exception ex)
+            {
+                resp.Error_Detail = "Error=> " + ex.Message;
+                resp.Result = false;
+                return resp;
+            }
+
+            return resp;
+        }
+
+        private SecureString SecStringMake(string insertValue)
+        {
+            SecureString secureS = new SecureString();
+            char[] chararray = insertValue.ToCharArray();
+            for (int i = 0; i < chararray.Length; i++)
+            {
+                secureS.AppendChar(chararray[i]);
+            }
+            return secureS;
+        }
+
+
+
+        public string GetPath()
+        {
+            return path;
+        }
+
+        public Response SignPDF(string filePath, string OutFilePath, string SignLocation, string SignOn, string SrNo, string Reason, string Location, string PIN, string ExcludePageNo)
+        {
+            if (OutFilePath.Trim().Length == 0)
+            {
+                OutFilePath = filePath;
+            }
+            Response resp = (Response)Activator.CreateInstance(typeof(Response));
+            if (licenseok == false)
+            {
+                resp.Result = false;
+                resp.Error_Detail = "License Expired";
+                return resp;
+
+            }
+
+            #region check Licencing Time
+            try
+            {
+                if (!File.Exists(path + "odt.txt"))
+                {
+                    AuthHeader aa = new AuthHeader();
+                    Service1 ss = new Service1();
+                    aa.UserName = "<username>";
+                    aa.Password = "<password>";
+                    ss.AuthHeaderValue = aa;
+                    var dec = Encryption.Decrypt(ss.GetCompanyDate(comp), RegIn.LicenseInfo.strKey);
+                    Service1 ss1 = new Service1();
+                    ss1.AuthHeaderValue = aa;
+                    var serverdt = ss1.GetDateTime();
+
+                    DateTime companyDate = new DateTime(dec.Substring(0, 4).ToInt(), dec.Substring(4, 2).ToInt(), dec.Substring(6, 2).ToInt());
+                    DateTime serverDate = new DateTime(serverdt.Substring(0, 4).ToInt(), serverdt.Substring(4, 2).ToInt(), serverdt.Substring(6, 2).ToInt());
+                    TimeSpan ts = serverDate.Date.Subtract(companyDate);
+                    if (ts.TotalMinutes > 300)
+                    {
+                        resp.Result = false;
+                        resp.Error_Detail = "Kindly Check Your Date and Time, it required to match with Live Server";
+                        File.WriteAllText(path + "odt.txt", Encryption.Encrypt(dec + "," + serverdt + "#", RegIn.LicenseInfo.strKey));
+                        return resp;
+                    }
+                    else
+                    {
+                        File.WriteAllText(path + "odt.txt", Encryption.Encrypt(new[] { dec, ",", serverdt, ",", DateTime.Now.ToString("MMM-dd-yyyy") }.StringMerger(), RegIn.LicenseInfo.strKey));
+                    }
+                }
+                else
+                {
+                    try
+                    {
+
+                        var lastTime = Encryption.Decrypt(File.ReadAllText(path + "odt.txt"), RegIn.LicenseInfo.strKey);
+                        if (lastTime.Split(',')[2].ToString() != "L")
+                        {
+                            var ln = lastTime.Split(',')[2].ToString().ToDouble();
+                            if (ln != DateTime.Now.ToString("MMM-dd-yyyy").ToDouble())
+                            {
+                                AuthHeader aa = new AuthHeader();
+                                Service1 ss = new Service1();
+                                aa.UserName = "<username>";
+                                aa.Password = "<password>";
+                                ss.AuthHeaderValue = aa;
+                                var dec = Encryption.Decrypt(ss.GetCompanyDate(comp), RegIn.LicenseInfo.strKey);
+                                Service1 ss1 = new Service1();
+                                ss1.AuthHeaderValue = aa;
+                                var serverdt = ss1.GetDateTime();
+
+                                DateTime companyDate = new DateTime(dec.Substring(0, 4).ToInt(), dec.Substring(4, 2).ToInt(), dec.Substring(6, 2).ToInt());
+                                DateTime serverDate = new DateTime(serverdt.Substring(0, 4).ToInt(), serverdt.Substring(4, 2).ToInt(), serverdt.Substring(6, 2).ToInt());
+                                TimeSpan ts = serverDate.Date.Subtract(companyDate);
+                                if (ts.TotalMinutes > 300)
+                                {
+                                    resp.Result = false;
+                                    resp.Error_Detail = "Kindly Check Your Date and Time, it required to match with Live Server";
+                                    File.WriteAllText(path + "odt.txt", Encryption.Encrypt(dec + "," + serverdt + "#", RegIn.LicenseInfo.strKey));
+                                    return resp;
+                                }
+                                else
+                                {
+                                    File.WriteAllText(path + "odt.txt", Encryption.Encrypt(new[] { dec, ",", serverdt, ",", DateTime.Now.ToString("MMM-dd-yyyy") }.StringMerger(), RegIn.LicenseInfo.strKey));
+                                }
+                            }
+                        }
+                        else
+                        {
+                            AuthHeader aa = new AuthHeader();
+                            Service1 ss = new Service1();
+                            aa.UserName = "<username>";
+                            aa.Password = "<password>";
+                            ss.AuthHeaderValue = aa;
+                            var dec = Encryption.Decrypt(ss.GetCompanyDate(comp), RegIn.LicenseInfo.strKey);
+                            Service1 ss1 = new Service1();
+                            ss1.AuthHeaderValue = aa;
+                            var serverdt = ss1.GetDateTime();
+
+                            DateTime companyDate = new DateTime(dec.Substring(0, 4).ToInt(), dec.Substring(4, 2).ToInt(), dec.Substring(6, 2).ToInt());
+                            DateTime serverDate = new DateTime(serverdt.Substring(0, 4).ToInt(), serverdt.Substring(4, 2).ToInt(), serverdt.Substring(6, 2).ToInt());
+                            TimeSpan ts = serverDate.Date.Subtract(companyDate);
+                            if (ts.TotalMinutes > 300)
+                            {
+                                resp.Result = false;
+                                resp.Error_Detail = "Kindly Check Your Date and Time, it required to match with Live Server";
+                                File.WriteAllText(path + "odt.txt", Encryption.Encrypt(dec + "," + serverdt + "#", RegIn.LicenseInfo.strKey));
+                                return resp;
+                            }
+                            else
+                            {
+                                File.WriteAllText(path + "odt.txt", Encryption.Encrypt(new[] { dec, ",", serverdt, ",", DateTime.Now.ToString("MMM-dd-yyyy") }.StringMerger(), RegIn.LicenseInfo.strKey));
+                            }
+                        }
+
+                    }
+                    catch
+                    {
+                        resp.Result = false;
+                        resp.Error_Detail = "Kindly Check Your Date and Time, it required to match with Live Server";
+                        return resp;
+                    }
+
+
+
+                }
+            }
+            catch
+            {
+            }
+            try
+            {
+                if (File.Exists(path + "odt.txt"))
+                {
+                    string lastTime = Encryption.Decrypt(File.ReadAllText(path + "odt.txt"), RegIn.LicenseInfo.strKey);
+
+                    if (lastTime.Split(',')[2].ToString() == "L")
+                    {
+                        resp.Result = false;
+                        resp.Error_Detail = "Kindly Check Your Date and Time, it required to match with Live Server";
+                        return resp;
+                    }
+
+                }
+            }
+            catch
+            {
+                resp.Result = false;
+                resp.Error_Detail = "Kindly Check Your Date and Time, it required to match with Live Server";
+                return resp;
+            }
+            #endregion
+
+
+
+            if (!Directory.Exists(path + "Temp")) { Directory.CreateDirectory(path + "Temp"); }
+            int signedPages = 0;
+            try
+            {
+                if (!Directory.Exists(path + "Temp")) { Directory.CreateDirectory(path + "Temp"); }
+            }
+            catch { }
+            if (SignOn == "Anywhere" || SignOn == "Page Wise Loc")
+            {
+                resp = new PdfSigner(filePath, SignLocation, path, OutFilePath).SignS(SrNo, PIN, SignOn, 0, Reason, Location);
+                resp.OutputFile = OutFilePath;
+            }
+            else
+            {
+                string tempPath = path + "Temp";
+                string s1 = filePath;
+                File.Copy(s1, new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), "0", Path.GetExtension(filePath) }.StringMerger(), true);
+                PdfReader pdfReader = new PdfReader(filePath);
+                int pagesCount = pdfReader.NumberOfPages;
+                pdfReader.Close();
+                pdfReader.Dispose();
+                bool proceed;
+
+                for (int j = 0; j < pagesCount; j++)
+                {
+                    string[] strC = ExcludePageNo.Split(',');
+                    proceed = false;
+                    foreach (var key in strC)
+                    {
+                        if ((key.Trim().Length > 0) && (key.ToInt() == (j + 1)))
+                        {
+                            proceed = true;
+                            break;
+                        }
+                    }
+                    if (proceed == true)
+                    {
+                        signedPages = j + 1;
+                        File.Copy(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger(), new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath) }.StringMerger());
+                        File.Delete(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger());
+                    }
+                    else
+                    {
+                        bool chksign = false;
+                        switch (SignOn)
+                        {
+                            case "First Page":
+                                if (j != 0)
+                                {
+                                    chksign = true;
+                                }
+
+                                break;
+                            case "Last Page":
+                                if (j + 1 != pagesCount)
+                                {
+                                    chksign = true;
+                                }
+                                break;
+                            case "Even Pages":
+                                if (decimal.Remainder(j + decimal.One, 2) != decimal.Zero)
+                                { chksign = true; }
+                                break;
+                            case "Odd Pages":
+                                if (decimal.Remainder(j + decimal.One, 2) == decimal.Zero)
+                                { chksign = true; }
+                                break;
+                            case "Middle Pages":
+                                if (j != 0 && j + 1 != pagesCount)
+                                {
+                                    chksign = true;
+                                }
+                                break;
+
+                        }
+                        if (!chksign)
+                        {
+                            resp = new PdfSigner(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger(), SignLocation, path, new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath) }.StringMerger()).SignS(SrNo, PIN, SignOn, j + 1, Reason, Location);
+                            File.Delete(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger());
+                            signedPages = j + 1;
+                            if (resp.Result == false)
+                            {
+                                break;
+                            }
+                        }
+                        else
+                        {
+                            signedPages = j + 1;
+                            File.Copy(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger(), new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath) }.StringMerger());
+                            File.Delete(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger());
+                        }
+                    }
+                }
+
+                File.Copy(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), signedPages.ToString(), Path.GetExtension(filePath) }.StringMerger(), OutFilePath, true);
+
+                resp.OutputFile = OutFilePath;
+            }
+
+
+            try
+            {
+                if (File.Exists(path + "\\temp-" + filePath))
+                {
+                    File.Delete(path + "\\temp-" + filePath);
+                }
+            }
+            catch { }
+            try
+            {
+                if (File.Exists(path + "\\" + (signedPages == 0 ? filePath : Path.GetFileNameWithoutExtension(filePath) + signedPages.ToString() + Path.GetExtension(filePath))))
+                {
+                    File.Delete(path + "\\" + (signedPages == 0 ? filePath : Path.GetFileNameWithoutExtension(filePath) + signedPages.ToString() + Path.GetExtension(filePath)));
+                }
+            }
+            catch { }
+            return resp;
+
+        }
+
+    }
+}
