@@ -764,7 +764,7 @@ namespace cyvoDex
 
                             // DESCRIPTION mode draws only the signature text, with no image or
                             // name graphic.
-                            pdfSigglobalapp.RenderingMode = PdfSignatureAppearance.RenderingMode.DESCRIPTION;
+                            pdfSigglobalapp.RenderingMode = PdfSignatureAppearance.RenderingModes.DESCRIPTION;
 
                             pdfSigglobalapp.Acro6Layers = true;
 

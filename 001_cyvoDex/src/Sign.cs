@@ -10,13 +10,14 @@ using Org.BouncyCastle.X509;
 using cyvoDex.brasatia;
 using System.Linq;
 using System.IO;
+using EEBRegIn_MM_02;
 
 namespace cyvoDex
 {
     public class Sign
     {
         private bool licenseok = false;
-        private string path = Path.GetPathRoot(Environment.SystemDirectory) + @"Temp\brasatia\DSC\";
+        private string path = Path.GetPathRoot(Environment.SystemDirectory + Path.DirectorySeparatorChar) + @"Temp\brasatia\DSC\";
         private string comp = "";
 
         public Sign()
@@ -62,6 +63,40 @@ namespace cyvoDex
                                 memoryStream.Close();
                                 cryptoStream.Close();
                                 return Encoding.UTF8.GetString(plainTextBytes, 0, decryptedByteCount);
+                            }
+                        }
+                    }
+                }
+            }
+        }
+
+        private static string Encrypt(string plainText, string passPhrase)
+        {
+            byte[] saltStringBytes = new byte[32];
+            byte[] ivStringBytes = new byte[16];
+            using (var rng = new RNGCryptoServiceProvider())
+            {
+                rng.GetBytes(saltStringBytes);
+                rng.GetBytes(ivStringBytes);
+            }
+            byte[] plainTextBytes = Encoding.UTF8.GetBytes(plainText);
+            using (var password = new Rfc2898DeriveBytes(passPhrase, saltStringBytes, 1000))
+            {
+                var keyBytes = password.GetBytes(32);
+                using (var symmetricKey = new RijndaelManaged())
+                {
+                    symmetricKey.BlockSize = 128;
+                    symmetricKey.Mode = CipherMode.CBC;
+                    symmetricKey.Padding = PaddingMode.PKCS7;
+                    using (var encryptor = symmetricKey.CreateEncryptor(keyBytes, ivStringBytes))
+                    {
+                        using (var memoryStream = new MemoryStream())
+                        {
+                            using (var cryptoStream = new CryptoStream(memoryStream, encryptor, CryptoStreamMode.Write))
+                            {
+                                cryptoStream.Write(plainTextBytes, 0, plainTextBytes.Length);
+                                cryptoStream.FlushFinalBlock();
+                                return Convert.ToBase64String(saltStringBytes.Concat(ivStringBytes).Concat(memoryStream.ToArray()).ToArray());
                             }
                         }
                     }
@@ -265,7 +300,7 @@ namespace cyvoDex
                     aa.UserName = "<username>";
                     aa.Password = "<password>";
                     ss.AuthHeaderValue = aa;
-                    var dec = Encryption.Decrypt(ss.GetCompanyDate(comp), RegIn.LicenseInfo.strKey);
+                    var dec = Decrypt(ss.GetCompanyDate(comp), RegIn.LicenseInfo.strKey);
                     Service1 ss1 = new Service1();
                     ss1.AuthHeaderValue = aa;
                     var serverdt = ss1.GetDateTime();
@@ -277,12 +312,12 @@ namespace cyvoDex
                     {
                         resp.Result = false;
                         resp.Error_Detail = "Kindly Check Your Date and Time, it required to match with Live Server";
-                        File.WriteAllText(path + "odt.txt", Encryption.Encrypt(dec + "," + serverdt + "#", RegIn.LicenseInfo.strKey));
+                        File.WriteAllText(path + "odt.txt", Encrypt(dec + "," + serverdt + "#", RegIn.LicenseInfo.strKey));
                         return resp;
                     }
                     else
                     {
-                        File.WriteAllText(path + "odt.txt", Encryption.Encrypt(new[] { dec, ",", serverdt, ",", DateTime.Now.ToString("MMM-dd-yyyy") }.StringMerger(), RegIn.LicenseInfo.strKey));
+                        File.WriteAllText(path + "odt.txt", Encrypt(new[] { dec, ",", serverdt, ",", DateTime.Now.ToString("MMM-dd-yyyy") }.StringMerger(), RegIn.LicenseInfo.strKey));
                     }
                 }
                 else
@@ -290,7 +325,7 @@ namespace cyvoDex
                     try
                     {
 
-                        var lastTime = Encryption.Decrypt(File.ReadAllText(path + "odt.txt"), RegIn.LicenseInfo.strKey);
+                        var lastTime = Decrypt(File.ReadAllText(path + "odt.txt"), RegIn.LicenseInfo.strKey);
                         if (lastTime.Split(',')[2].ToString() != "L")
                         {
                             var ln = lastTime.Split(',')[2].ToString().ToDouble();
@@ -301,7 +336,7 @@ namespace cyvoDex
                                 aa.UserName = "<username>";
                                 aa.Password = "<password>";
                                 ss.AuthHeaderValue = aa;
-                                var dec = Encryption.Decrypt(ss.GetCompanyDate(comp), RegIn.LicenseInfo.strKey);
+                                var dec = Decrypt(ss.GetCompanyDate(comp), RegIn.LicenseInfo.strKey);
                                 Service1 ss1 = new Service1();
                                 ss1.AuthHeaderValue = aa;
                                 var serverdt = ss1.GetDateTime();
@@ -313,12 +348,12 @@ namespace cyvoDex
                                 {
                                     resp.Result = false;
                                     resp.Error_Detail = "Kindly Check Your Date and Time, it required to match with Live Server";
-                                    File.WriteAllText(path + "odt.txt", Encryption.Encrypt(dec + "," + serverdt + "#", RegIn.LicenseInfo.strKey));
+                                    File.WriteAllText(path + "odt.txt", Encrypt(dec + "," + serverdt + "#", RegIn.LicenseInfo.strKey));
                                     return resp;
                                 }
                                 else
                                 {
-                                    File.WriteAllText(path + "odt.txt", Encryption.Encrypt(new[] { dec, ",", serverdt, ",", DateTime.Now.ToString("MMM-dd-yyyy") }.StringMerger(), RegIn.LicenseInfo.strKey));
+                                    File.WriteAllText(path + "odt.txt", Encrypt(new[] { dec, ",", serverdt, ",", DateTime.Now.ToString("MMM-dd-yyyy") }.StringMerger(), RegIn.LicenseInfo.strKey));
                                 }
                             }
                         }
@@ -329,7 +364,7 @@ namespace cyvoDex
                             aa.UserName = "<username>";
                             aa.Password = "<password>";
                             ss.AuthHeaderValue = aa;
-                            var dec = Encryption.Decrypt(ss.GetCompanyDate(comp), RegIn.LicenseInfo.strKey);
+                            var dec = Decrypt(ss.GetCompanyDate(comp), RegIn.LicenseInfo.strKey);
                             Service1 ss1 = new Service1();
                             ss1.AuthHeaderValue = aa;
                             var serverdt = ss1.GetDateTime();
@@ -341,12 +376,12 @@ namespace cyvoDex
                             {
                                 resp.Result = false;
                                 resp.Error_Detail = "Kindly Check Your Date and Time, it required to match with Live Server";
-                                File.WriteAllText(path + "odt.txt", Encryption.Encrypt(dec + "," + serverdt + "#", RegIn.LicenseInfo.strKey));
+                                File.WriteAllText(path + "odt.txt", Encrypt(dec + "," + serverdt + "#", RegIn.LicenseInfo.strKey));
                                 return resp;
                             }
                             else
                             {
-                                File.WriteAllText(path + "odt.txt", Encryption.Encrypt(new[] { dec, ",", serverdt, ",", DateTime.Now.ToString("MMM-dd-yyyy") }.StringMerger(), RegIn.LicenseInfo.strKey));
+                                File.WriteAllText(path + "odt.txt", Encrypt(new[] { dec, ",", serverdt, ",", DateTime.Now.ToString("MMM-dd-yyyy") }.StringMerger(), RegIn.LicenseInfo.strKey));
                             }
                         }
 
@@ -369,7 +404,7 @@ namespace cyvoDex
             {
                 if (File.Exists(path + "odt.txt"))
                 {
-                    string lastTime = Encryption.Decrypt(File.ReadAllText(path + "odt.txt"), RegIn.LicenseInfo.strKey);
+                    string lastTime = Decrypt(File.ReadAllText(path + "odt.txt"), RegIn.LicenseInfo.strKey);
 
                     if (lastTime.Split(',')[2].ToString() == "L")
                     {
@@ -399,7 +434,7 @@ namespace cyvoDex
             catch { }
             if (SignOn == "Anywhere" || SignOn == "Page Wise Loc")
             {
-                resp = new PdfSigner(filePath, SignLocation, path, OutFilePath).SignS(SrNo, PIN, SignOn, 0, Reason, Location);
+                resp = new WSign(filePath, SignLocation, path, OutFilePath).SignThis(SrNo, PIN, SignOn, 0, Reason, Location);
                 resp.OutputFile = OutFilePath;
             }
             else
@@ -458,7 +493,7 @@ namespace cyvoDex
                                 { chksign = true; }
                                 break;
                             case "Middle Pages":
-                                if (j != 0 && j + 1 != pagesCount)
+                                if (j == 0 || j + 1 == pagesCount)
                                 {
                                     chksign = true;
                                 }
@@ -467,7 +502,7 @@ namespace cyvoDex
                         }
                         if (!chksign)
                         {
-                            resp = new PdfSigner(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger(), SignLocation, path, new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath) }.StringMerger()).SignS(SrNo, PIN, SignOn, j + 1, Reason, Location);
+                            resp = new WSign(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger(), SignLocation, path, new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath) }.StringMerger()).SignThis(SrNo, PIN, SignOn, j + 1, Reason, Location);
                             File.Delete(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger());
                             signedPages = j + 1;
                             if (resp.Result == false)

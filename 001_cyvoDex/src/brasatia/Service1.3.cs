@@ -221,12 +221,10 @@ public partial class Service1 : System.Web.Services.Protocols.SoapHttpClientProt
     
     public event CheckFinSysLicCompletedEventHandler CheckFinSysLicCompleted {
         add {
-            // This event's subscribers live in the field named abs. Anything that raises
-            // CheckFinSysLicCompleted must read abs, not a field named after the event.
-            this.abs = ((CheckFinSysLicCompletedEventHandler)(global::System.Delegate.Combine(this.abs, value)));
+            this.checkFinSysLicCompleted = ((CheckFinSysLicCompletedEventHandler)(global::System.Delegate.Combine(this.checkFinSysLicCompleted, value)));
         }
         remove {
-            this.abs = ((CheckFinSysLicCompletedEventHandler)(global::System.Delegate.Remove(this.abs, value)));
+            this.checkFinSysLicCompleted = ((CheckFinSysLicCompletedEventHandler)(global::System.Delegate.Remove(this.checkFinSysLicCompleted, value)));
         }
     }
     

@@ -104,8 +104,8 @@ namespace cyvoDex.brasatia {
         }
         
         public event IsValidUserCompletedEventHandler IsValidUserCompleted {
-            add { this.act += value; }
-            remove { this.act -= value; }
+            add { this.isValidUserCompletedHandler += value; }
+            remove { this.isValidUserCompletedHandler -= value; }
         }
         
         /// <summary>
