@@ -896,7 +896,7 @@ Public Class BusyLib
     ''' Produces CertificateArr holding Certificate elements with Name and SrNo, without the XML
     ''' declaration. Both collections must have the same length and order.
     ''' </summary>
-    Private Function MakeCertificateXMLStr(p_ColName As VB.Collection, p_ColSrNo As VB.Collection) As String
+    Friend Function MakeCertificateXMLStr(p_ColName As VB.Collection, p_ColSrNo As VB.Collection) As String
 
         Dim myDoc As New XmlDocument
         Dim ChildNode As XmlNode
