@@ -59,7 +59,7 @@ Public Class GSTFunctions2
             Dim lv_cookies As New CookieContainer()
 
             For Each key As Object In p_Cookiesdict.Keys
-                lv_cookies.Add(New Cookie(key.ToString, p_Cookiesdict.Item(key).ToString) With {
+                lv_cookies.Add(New System.Net.Cookie(key.ToString, p_Cookiesdict.Item(key).ToString) With {
                     .Domain = lv_uri.Host
                 })
             Next
@@ -174,7 +174,7 @@ Public Class GSTFunctions2
 
             ' Usage is recorded only after a successful download. The report ID comes from
             ' p_ICol(1).
-            If FindAndDownloadNoticeOrder(lv_NoticeOrderId, lv_Type, lv_DtOfIssue, lv_NoticeOrderPDFName, lv_errMsg) Then
+            If FindAndDownloadNoticeOrder(lv_Type, lv_NoticeOrderId, lv_DtOfIssue, lv_NoticeOrderPDFName, lv_errMsg) Then
                 lv_UdtReportAPIUsage.ReportID = p_ICol(1)
                 lv_UdtReportAPIUsage.ReportSubType = ""
                 lv_UdtReportAPIUsage.ReportFormat = "Direct"
