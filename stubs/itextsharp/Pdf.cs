@@ -53,12 +53,11 @@ namespace iTextSharp.text.pdf
     public class PdfStamper : IDisposable
     {
         private readonly lgpl::iTextSharp.text.pdf.PdfStamper inner;
-        private bool closed;
 
         private PdfStamper(lgpl::iTextSharp.text.pdf.PdfStamper stamper)
         {
             inner = stamper;
-            SignatureAppearance = new PdfSignatureAppearance(stamper.SignatureAppearance, this);
+            SignatureAppearance = new PdfSignatureAppearance(stamper.SignatureAppearance);
         }
 
         public static PdfStamper CreateSignature(PdfReader reader, Stream os, char pdfVersion, string tempFile, bool append)
@@ -68,15 +67,7 @@ namespace iTextSharp.text.pdf
 
         public PdfSignatureAppearance SignatureAppearance { get; private set; }
 
-        // Signing writes and closes the document, so a later Close has nothing left to do.
-        internal void MarkClosed() { closed = true; }
-
-        public void Close()
-        {
-            if (closed) return;
-            closed = true;
-            inner.Close();
-        }
+        public void Close() { inner.Close(); }
 
         public void Dispose() { Close(); }
     }
@@ -86,12 +77,10 @@ namespace iTextSharp.text.pdf
         public enum RenderingModes { DESCRIPTION }
 
         internal readonly lgpl::iTextSharp.text.pdf.PdfSignatureAppearance Inner;
-        internal readonly PdfStamper Stamper;
 
-        internal PdfSignatureAppearance(lgpl::iTextSharp.text.pdf.PdfSignatureAppearance inner, PdfStamper stamper)
+        internal PdfSignatureAppearance(lgpl::iTextSharp.text.pdf.PdfSignatureAppearance inner)
         {
             Inner = inner;
-            Stamper = stamper;
         }
 
         public RenderingModes RenderingMode

@@ -46,7 +46,6 @@ namespace iTextSharp.text.pdf.security
         public static void SignDetached(PdfSignatureAppearance sap, IExternalSignature externalSignature, ICollection<Org.BouncyCastle.X509.X509Certificate> chain, object crlList, object ocspClient, object tsaClient, int estimatedSize, CryptoStandard sigtype)
         {
             lgpl::iTextSharp.text.pdf.security.MakeSignature.SignDetached(sap.Inner, new Signer(externalSignature), chain, null, null, null, estimatedSize, lgpl::iTextSharp.text.pdf.security.CryptoStandard.Cms);
-            sap.Stamper.MarkClosed();
         }
     }
 }
