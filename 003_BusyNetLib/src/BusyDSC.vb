@@ -74,7 +74,6 @@ Module BusyDSC
         End Sub
 
         Public Overrides Sub RenderText(renderInfo As TextRenderInfo)
-            MyBase.RenderText(renderInfo)
             If Found Is Nothing AndAlso m_Text <> "" AndAlso renderInfo.GetText().Contains(m_Text) Then
                 Found = renderInfo.GetBaseline().GetEndPoint()
             End If
