@@ -96,5 +96,26 @@ namespace cyvoDex.Tests
             Assert.Equal(pages, signatures.Select(s => s.Item1).ToArray());
             Assert.All(signatures, s => Assert.True(s.Item2));
         }
+
+        [Fact]
+        public void SignPdfSignsTheSameFilePageWiseAgain()
+        {
+            var cert = TestFiles.Certificate();
+            string pdf = TestFiles.Pdf("Signatory", "Signatory", "Signatory");
+            string output = pdf + ".out.pdf";
+            Assert.True(Licensed().SignPDF(pdf, output, "Signatory", "Even Pages", cert.SerialNumber, "", "", "1234", "").Result);
+            var res = Licensed().SignPDF(pdf, output, "Signatory", "Even Pages", cert.SerialNumber, "", "", "1234", "");
+            Assert.True(res.Result, res.Error_Detail);
+            Assert.Equal(new[] { 2 }, TestFiles.Signatures(output).Select(s => s.Item1).ToArray());
+        }
+
+        [Fact]
+        public void SignPdfPageWiseAnswersSignThisFailure()
+        {
+            string pdf = TestFiles.Pdf("Signatory", "Signatory");
+            var res = Licensed().SignPDF(pdf, pdf + ".out.pdf", "Signatory", "First Page", "00", "", "", "1234", "");
+            Assert.False(res.Result);
+            Assert.Equal("Unable to Fetch Detail", res.Error_Detail);
+        }
     }
 }

@@ -519,7 +519,10 @@ namespace cyvoDex
                     }
                 }
 
-                File.Copy(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), signedPages.ToString(), Path.GetExtension(filePath) }.StringMerger(), OutFilePath, true);
+                if (resp.Result)
+                {
+                    File.Copy(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), signedPages.ToString(), Path.GetExtension(filePath) }.StringMerger(), OutFilePath, true);
+                }
 
                 resp.OutputFile = OutFilePath;
             }
@@ -535,9 +538,9 @@ namespace cyvoDex
             catch { }
             try
             {
-                if (File.Exists(path + "\\" + (signedPages == 0 ? filePath : Path.GetFileNameWithoutExtension(filePath) + signedPages.ToString() + Path.GetExtension(filePath))))
+                if (File.Exists(path + "Temp\\" + (signedPages == 0 ? filePath : Path.GetFileNameWithoutExtension(filePath) + signedPages.ToString() + Path.GetExtension(filePath))))
                 {
-                    File.Delete(path + "\\" + (signedPages == 0 ? filePath : Path.GetFileNameWithoutExtension(filePath) + signedPages.ToString() + Path.GetExtension(filePath)));
+                    File.Delete(path + "Temp\\" + (signedPages == 0 ? filePath : Path.GetFileNameWithoutExtension(filePath) + signedPages.ToString() + Path.GetExtension(filePath)));
                 }
             }
             catch { }

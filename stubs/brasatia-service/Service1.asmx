@@ -2,7 +2,8 @@
 // Stand-in for the vendor's SOAP service, which can't be had here: the operations that
 // cyvoDex.brasatia.Service1 calls, answered from the small data files in App_Data. Its sign-in
 // checks look users up in App_Data/users.xml; its licence-time checks always refuse.
-// Start: xsp4 --address 127.0.0.1 --port 8095 --root stubs/brasatia-service --nonstop
+// Start: dotnet build stubs/brasatia-service/host/ServiceHost.csproj, then
+// mono stubs/brasatia-service/bin/ServiceHost.exe http://127.0.0.1:8095/ stubs/brasatia-service
 using System.Data;
 using System.Web.Services;
 using System.Web.Services.Protocols;
