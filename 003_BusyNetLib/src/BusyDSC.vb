@@ -3,11 +3,15 @@
 ''' their PIN check, and signing a PDF in place.
 ''' </summary>
 Module BusyDSC
-    Private Function FindCertificate(p_Match As Func(Of X509Certificate2, Boolean)) As X509Certificate2
+    Private Function CertificatesWithKey() As List(Of X509Certificate2)
         Dim store As New X509Store(StoreName.My, StoreLocation.CurrentUser)
         store.Open(OpenFlags.ReadOnly)
-        FindCertificate = store.Certificates.Cast(Of X509Certificate2)().FirstOrDefault(Function(c) c.HasPrivateKey AndAlso p_Match(c))
+        CertificatesWithKey = store.Certificates.Cast(Of X509Certificate2)().Where(Function(c) c.HasPrivateKey).ToList()
         store.Close()
+    End Function
+
+    Private Function FindCertificate(p_Match As Func(Of X509Certificate2, Boolean)) As X509Certificate2
+        FindCertificate = CertificatesWithKey().FirstOrDefault(p_Match)
     End Function
 
     Private Function DSCName(p_Cert As X509Certificate2) As String
@@ -17,16 +21,10 @@ Module BusyDSC
     Public Function LoadCertificatesFromBUSY() As String
         Dim ColName As New Collection
         Dim ColSrNo As New Collection
-        Dim store As New X509Store(StoreName.My, StoreLocation.CurrentUser)
-
-        store.Open(OpenFlags.ReadOnly)
-        For Each cert As X509Certificate2 In store.Certificates
-            If cert.HasPrivateKey Then
-                ColName.Add(DSCName(cert))
-                ColSrNo.Add(cert.SerialNumber)
-            End If
+        For Each cert As X509Certificate2 In CertificatesWithKey()
+            ColName.Add(DSCName(cert))
+            ColSrNo.Add(cert.SerialNumber)
         Next
-        store.Close()
 
         LoadCertificatesFromBUSY = New BusyLib().MakeCertificateXMLStr(ColName, ColSrNo)
     End Function
