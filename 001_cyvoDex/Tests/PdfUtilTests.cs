@@ -30,12 +30,16 @@ namespace cyvoDex.Tests
         }
 
         [Fact]
-        public void SignThisWithAnUnknownSerialFetchesNoDetail()
+        public void SignThisAnswersWhyItFails()
         {
             string src = TestFiles.Pdf("Signatory");
             var res = new WSign(src, "Signatory", Path.GetTempPath(), src + ".out.pdf").SignThis("00DEAD", "1234", "Anywhere", 0, "", "");
             Assert.False(res.Result);
             Assert.Equal("Unable to Fetch Detail", res.Error_Detail);
+
+            res = new WSign(src, "Signatory", Path.GetTempPath(), src + ".out.pdf").SignThis(TestFiles.Certificate().SerialNumber, null, "Anywhere", 0, "", "");
+            Assert.False(res.Result);
+            Assert.False(string.IsNullOrEmpty(res.Error_Detail));
         }
 
         [Fact]

@@ -28,6 +28,19 @@ namespace cyvoDex.Tests
             var missing = new Sign().checkPIN("00112233445566778899AABBCCDDEEFF00112233", "1234");
             Assert.False(missing.Result);
             Assert.Equal("No certificate Found", missing.Error_Detail);
+
+            // A LOG folder in the DSC folder turns logging on; a file of that name leaves it off.
+            string log = new Sign().GetPath() + "LOG";
+            File.WriteAllText(log, "");
+            try { Assert.True(new Sign().checkPIN(cert.Thumbprint, "1234").Result); }
+            finally { File.Delete(log); }
+            Directory.CreateDirectory(log);
+            try
+            {
+                Assert.True(new Sign().checkPIN(cert.Thumbprint, "1234").Result);
+                Assert.Contains("checkPIN A3", File.ReadAllText(Directory.GetFiles(log + "\\PDF").Single()));
+            }
+            finally { Directory.Delete(log, true); }
         }
 
         [Fact]

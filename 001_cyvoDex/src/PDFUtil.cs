@@ -647,8 +647,8 @@ namespace cyvoDex
             {
                 X509Store x509Store = new X509Store(StoreName.My, StoreLocation.CurrentUser);
                 x509Store.Open(OpenFlags.ReadOnly);
-                // Calling this inside the try means a logging failure ends signing with the
-                // default response.
+                // Calling this inside the try means a logging failure ends signing with its
+                // message as the error detail.
                 CreateExcel("Inside Loop Opening Store", 1);
 
                 // validOnly is false, so expired or untrusted certificates with this serial are
@@ -678,7 +678,7 @@ namespace cyvoDex
                 SecureString _pass = getSecureString(PIN);
                 CreateExcel("Inside Loop ");
                 // This cast throws when the private key is not a CSP RSA key. The outer catch then
-                // returns _res without an error detail.
+                // returns the exception's message as the error detail.
                 RSACryptoServiceProvider _pvtKey = (RSACryptoServiceProvider)_2020Box.PrivateKey;
                 CreateExcel("Inside Loop Key");
                 // The PIN goes into the key container parameters as the key password. Provider,
@@ -710,6 +710,7 @@ namespace cyvoDex
             }
             catch (Exception ex)
             {
+                _res.Error_Detail = ex.Message;
             }
 
             return _res;

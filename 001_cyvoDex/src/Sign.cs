@@ -27,7 +27,7 @@ namespace cyvoDex
 
         private void PDF(string s)
         {
-            if (File.Exists(path + "LOG"))
+            if (Directory.Exists(path + "LOG"))
             {
                 if (!Directory.Exists(path + "LOG\\PDF"))
                 {
