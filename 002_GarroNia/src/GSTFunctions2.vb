@@ -463,6 +463,7 @@ Public Class GSTFunctions2
             p_ErrMsg = ex.Message
 
         Finally
+            If lv_response IsNot Nothing Then lv_response.Close()
             lv_response = Nothing
         End Try
 
@@ -571,6 +572,7 @@ Public Class GSTFunctions2
             p_ErrMsg = ex.Message
 
         Finally
+            If lv_response IsNot Nothing Then lv_response.Close()
             lv_response = Nothing
         End Try
 
@@ -695,6 +697,7 @@ Public Class GSTFunctions2
             p_ErrMsg = ex.Message
 
         Finally
+            If lv_response IsNot Nothing Then lv_response.Close()
             lv_response = Nothing
 
         End Try
