@@ -71,13 +71,13 @@ Public Class BusyLibTests
 
         Assert.True(busy.UploadFile("bill.pdf", file, url & "ok", HeaderXML, resp, err), err)
         Assert.Equal("abc", seen("X-Token"))
-        Assert.Equal("application\pdf", seen("Content-Type"))
+        Assert.Equal("application/pdf", seen("Content-Type"))
         Assert.Equal(Convert.ToBase64String({1, 2, 3, 250}), seen("Body"))
         Assert.Contains("<Header><HeaderCaption>X-Id</HeaderCaption><HeaderValue>7</HeaderValue></Header>", resp)
 
         Assert.False(busy.UploadFile("bill.jpg", file, url & "refuse", HeaderXML, resp, err))
         Assert.Equal("Bad file", err)
-        Assert.Equal("application\jpg", seen("Content-Type"))
+        Assert.Equal("application/jpg", seen("Content-Type"))
 
         Assert.False(busy.UploadFile("bill.xml", file, url & "missing", HeaderXML, resp, err))
         Assert.Contains("404", err)

@@ -146,11 +146,11 @@ Public Class BusyLib
     End Function
 
     <Runtime.InteropServices.DllImport("user32.dll")>
-    Private Shared Function SetThreadDpiAwarenessContext(dpiContext As Integer) As Integer
+    Private Shared Function SetThreadDpiAwarenessContext(dpiContext As IntPtr) As IntPtr
     End Function
 
     <Runtime.InteropServices.DllImport("user32.dll")>
-    Private Shared Function GetThreadDpiAwarenessContext() As Integer
+    Private Shared Function GetThreadDpiAwarenessContext() As IntPtr
     End Function
 
     ''' <summary>
@@ -172,7 +172,7 @@ Public Class BusyLib
             ' rather than the 96 an unaware thread would see, and the previous mode is restored
             ' afterwards. On Windows versions without these user32 entry points the call throws
             ' and the Catch returns "N.A.".
-            Dim currentMode As Integer = GetThreadDpiAwarenessContext()
+            Dim currentMode As IntPtr = GetThreadDpiAwarenessContext()
             SetThreadDpiAwarenessContext(DPI_AWARENESS_CONTEXT_SYSTEM_AWARE)
             Dim graphics As Graphics = Graphics.FromHwnd(IntPtr.Zero)
             Dim dpiX As Integer = 0
@@ -196,7 +196,7 @@ Public Class BusyLib
     ''' </summary>
     Public Function getScreenResolution() As String
         Try
-            Dim currentMode As Integer = GetThreadDpiAwarenessContext()
+            Dim currentMode As IntPtr = GetThreadDpiAwarenessContext()
             SetThreadDpiAwarenessContext(DPI_AWARENESS_CONTEXT_SYSTEM_AWARE)
             Dim resoltn As String = My.Computer.Screen.Bounds.Width.ToString & " x " & My.Computer.Screen.Bounds.Height.ToString
             SetThreadDpiAwarenessContext(currentMode)
@@ -409,8 +409,10 @@ Public Class BusyLib
                                         If Not String.IsNullOrEmpty(version) Then
                                             installedVersions.Add(version)
                                         End If
+                                        subKey.Close()
                                     End If
                                 Next
+                                versionKey.Close()
                             End If
                         End If
                     Next
@@ -540,9 +542,9 @@ Public Class BusyLib
             ' The content type depends only on the last three characters of p_FileName, compared
             ' case-insensitively. "x.PDF" matches, while "a.jpeg" falls through to text/xml.
             If UCase(Right(p_FileName, 3)) = "PDF" Then
-                requestObj.ContentType = "application\pdf"
+                requestObj.ContentType = "application/pdf"
             ElseIf UCase(Right(p_FileName, 3)) = "JPG" Then
-                requestObj.ContentType = "application\jpg"
+                requestObj.ContentType = "application/jpg"
             Else
                 requestObj.ContentType = "text/xml"
             End If
@@ -596,6 +598,7 @@ Public Class BusyLib
 
             p_ResponseXML = MakeHeaderXMLStr(myHeaderCol, myHeaderValCol)
 
+            responseObj.Close()
             requestObj = Nothing
             responseObj = Nothing
 
@@ -677,6 +680,7 @@ Public Class BusyLib
 
             p_RespHeaderXML = MakeHeaderXMLStr(myHeaderCol, myHeaderValCol)
 
+            responseObj.Close()
             requestObj = Nothing
             responseObj = Nothing
 
@@ -703,19 +707,20 @@ Public Class BusyLib
         Dim buffer As Byte() = Nothing
 
         If String.IsNullOrEmpty(FilePath) Then
-            Throw New ArgumentNullException("File Name Cannot be Null or Empty", "FilePath")
+            Throw New ArgumentNullException("FilePath", "File Name Cannot be Null or Empty")
         End If
 
         Try
             Dim fileInfo As New IO.FileInfo(FilePath)
             Dim numBytes As Long = fileInfo.Length
-            Dim fStream As New IO.FileStream(FilePath, IO.FileMode.Open, IO.FileAccess.Read)
-            Dim br As New IO.BinaryReader(fStream)
-            buffer = br.ReadBytes(Convert.ToInt32(numBytes))
-            numBytes = 0
-            fStream.Close()
-            fStream.Dispose()
-            br.Close()
+            Using fStream As New IO.FileStream(FilePath, IO.FileMode.Open, IO.FileAccess.Read)
+                Dim br As New IO.BinaryReader(fStream)
+                buffer = br.ReadBytes(Convert.ToInt32(numBytes))
+                numBytes = 0
+                fStream.Close()
+                fStream.Dispose()
+                br.Close()
+            End Using
             ConvertFiletoBytes = buffer
         Catch
             ConvertFiletoBytes = Nothing
@@ -1018,7 +1023,7 @@ Public Class BusyLib
     ''' <summary>
     ''' Only checks that cyvoDexBrasatia.dll is in the application folder.
     ''' </summary>
-    Public Function CheckBrasatiaVendor(p_ErrMsg As String) As Boolean
+    Public Function CheckBrasatiaVendor(ByRef p_ErrMsg As String) As Boolean
         Dim FilePath As String
 
         FilePath = My.Application.Info.DirectoryPath & "\" & "cyvoDexBrasatia.dll"
@@ -1224,24 +1229,24 @@ Public Class BusyLib
             ' Convert Base64 to Image
             Using ms As New MemoryStream(imageBytes)
                 img = Image.FromStream(ms)
-            End Using
 
-            ' Draw image on Bitmap with white background
-            Using bmp As New Bitmap(img.Width, img.Height)
-                Using g As Graphics = Graphics.FromImage(bmp)
-                    ' JPEG has no alpha channel, so transparent areas are laid onto white before
-                    ' saving.
-                    g.Clear(Color.White)
-                    ' Width and height are given explicitly so the image is drawn at its pixel
-                    ' size, whatever DPI is stored in the file.
-                    g.DrawImage(img, 0, 0, img.Width, img.Height)
+                ' Draw image on Bitmap with white background
+                Using bmp As New Bitmap(img.Width, img.Height)
+                    Using g As Graphics = Graphics.FromImage(bmp)
+                        ' JPEG has no alpha channel, so transparent areas are laid onto white before
+                        ' saving.
+                        g.Clear(Color.White)
+                        ' Width and height are given explicitly so the image is drawn at its pixel
+                        ' size, whatever DPI is stored in the file.
+                        g.DrawImage(img, 0, 0, img.Width, img.Height)
+                    End Using
+
+                    ' Save as JPG
+                    bmp.Save(p_outputJpgPath, System.Drawing.Imaging.ImageFormat.Jpeg)
                 End Using
 
-                ' Save as JPG
-                bmp.Save(p_outputJpgPath, System.Drawing.Imaging.ImageFormat.Jpeg)
+                img.Dispose()
             End Using
-
-            img.Dispose()
 
             ConvertBase64StrPngToJpg = True
         Catch ex As Exception
