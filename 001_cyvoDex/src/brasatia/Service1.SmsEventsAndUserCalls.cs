@@ -54,8 +54,8 @@ namespace cyvoDex.brasatia {
         }
         
         public event newGetPendingSMSCompletedEventHandler newGetPendingSMSCompleted {
-            add { this.newGetPendingSMSCompleted2 += value; }
-            remove { this.newGetPendingSMSCompleted2 -= value; }
+            add { this.newGetPendingSMSCompletedHandler += value; }
+            remove { this.newGetPendingSMSCompletedHandler -= value; }
         }
         
         public event UpdateSMSCreditCompletedEventHandler UpdateSMSCreditCompleted {
@@ -64,43 +64,43 @@ namespace cyvoDex.brasatia {
         }
         
         public event getReportDateWiseCompletedEventHandler getReportDateWiseCompleted {
-            add { this.getReportDateWiseCompleted2 += value; }
-            remove { this.getReportDateWiseCompleted2 -= value; }
+            add { this.getReportDateWiseCompletedHandler += value; }
+            remove { this.getReportDateWiseCompletedHandler -= value; }
         }
         
         public event getReportDateWise1CompletedEventHandler getReportDateWise1Completed {
-            add { this.getReportDateWise1Completed2 += value; }
-            remove { this.getReportDateWise1Completed2 -= value; }
+            add { this.getReportDateWise1CompletedHandler += value; }
+            remove { this.getReportDateWise1CompletedHandler -= value; }
         }
         
         public event getReportMobileNumberwiseCompletedEventHandler getReportMobileNumberwiseCompleted {
-            add { this.getReportMobileNumberwiseCompleted2 += value; }
-            remove { this.getReportMobileNumberwiseCompleted2 -= value; }
+            add { this.getReportMobileNumberwiseCompletedHandler += value; }
+            remove { this.getReportMobileNumberwiseCompletedHandler -= value; }
         }
         
         public event getReportMobileNumberwise1CompletedEventHandler getReportMobileNumberwise1Completed {
-            add { this.getReportMobileNumberwise1Completed2 += value; }
-            remove { this.getReportMobileNumberwise1Completed2 -= value; }
+            add { this.getReportMobileNumberwise1CompletedHandler += value; }
+            remove { this.getReportMobileNumberwise1CompletedHandler -= value; }
         }
         
         public event getReportTextwiseCompletedEventHandler getReportTextwiseCompleted {
-            add { this.getReportTextwiseCompleted2 += value; }
-            remove { this.getReportTextwiseCompleted2 -= value; }
+            add { this.getReportTextwiseCompletedHandler += value; }
+            remove { this.getReportTextwiseCompletedHandler -= value; }
         }
         
         public event getReportTextwise1CompletedEventHandler getReportTextwise1Completed {
-            add { this.getReportTextwise1Completed2 += value; }
-            remove { this.getReportTextwise1Completed2 -= value; }
+            add { this.getReportTextwise1CompletedHandler += value; }
+            remove { this.getReportTextwise1CompletedHandler -= value; }
         }
         
         public event getReportNameWiseCompletedEventHandler getReportNameWiseCompleted {
-            add { this.getReportNameWiseCompleted2 += value; }
-            remove { this.getReportNameWiseCompleted2 -= value; }
+            add { this.getReportNameWiseCompletedHandler += value; }
+            remove { this.getReportNameWiseCompletedHandler -= value; }
         }
         
         public event getReportNameWise1CompletedEventHandler getReportNameWise1Completed {
-            add { this.getReportNameWise1Completed2 += value; }
-            remove { this.getReportNameWise1Completed2 -= value; }
+            add { this.getReportNameWise1CompletedHandler += value; }
+            remove { this.getReportNameWise1CompletedHandler -= value; }
         }
         
         public event IsValidUserCompletedEventHandler IsValidUserCompleted {

@@ -22,39 +22,39 @@ namespace cyvoDex.brasatia {
         
         private AuthHeader authHeader;
         
-        private System.Threading.SendOrPostCallback operationCallback05;
+        private System.Threading.SendOrPostCallback ActivateSMSServiceDealerCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback06;
+        private System.Threading.SendOrPostCallback test11Callback;
         
-        private System.Threading.SendOrPostCallback operationCallback07;
+        private System.Threading.SendOrPostCallback setDNDSMSServiceCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback08;
+        private System.Threading.SendOrPostCallback removeDNDSMSServiceCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback09;
+        private System.Threading.SendOrPostCallback getAllDNDActivatedCompanyCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback10;
+        private System.Threading.SendOrPostCallback CheckLastRegistrationCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback11;
+        private System.Threading.SendOrPostCallback CheckCDKeyCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback12;
+        private System.Threading.SendOrPostCallback testSMSCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback13;
+        private System.Threading.SendOrPostCallback getDomainDetailCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback14;
+        private System.Threading.SendOrPostCallback getManCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback15;
+        private System.Threading.SendOrPostCallback getManNewCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback16;
+        private System.Threading.SendOrPostCallback getSMSSenderNameCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback17;
+        private System.Threading.SendOrPostCallback setSMSSenderNameCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback18;
+        private System.Threading.SendOrPostCallback DeleteSMSSenderNameCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback19;
+        private System.Threading.SendOrPostCallback getPayrollActivationDateCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback20;
+        private System.Threading.SendOrPostCallback getPayrollActiveModuleCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback21;
+        private System.Threading.SendOrPostCallback getHeaderByIDCallback;
         
         private System.Threading.SendOrPostCallback getCustomerIDCallback;
         
@@ -88,43 +88,43 @@ namespace cyvoDex.brasatia {
         
         private System.Threading.SendOrPostCallback SendMailCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback38;
+        private System.Threading.SendOrPostCallback UpdateSetupDownloadRequestCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback39;
+        private System.Threading.SendOrPostCallback SaveDetailExtCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback40;
+        private System.Threading.SendOrPostCallback SaveDetailCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback41;
+        private System.Threading.SendOrPostCallback CheckDCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback42;
+        private System.Threading.SendOrPostCallback CreateSetupDownloadRequestCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback43;
+        private System.Threading.SendOrPostCallback CheckRequestCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback44;
+        private System.Threading.SendOrPostCallback GetSrvDateCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback45;
+        private System.Threading.SendOrPostCallback CheckLicPeriodCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback46;
+        private System.Threading.SendOrPostCallback CheckModuleCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback47;
+        private System.Threading.SendOrPostCallback CheckSrvNewCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback48;
+        private System.Threading.SendOrPostCallback CheckvalidityForTDCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback49;
+        private System.Threading.SendOrPostCallback updatevalidityForTDCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback50;
+        private System.Threading.SendOrPostCallback CheckvalidityCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback51;
+        private System.Threading.SendOrPostCallback CheckSrvCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback52;
+        private System.Threading.SendOrPostCallback CheckSrvGenCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback53;
+        private System.Threading.SendOrPostCallback GetPayDetailCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback54;
+        private System.Threading.SendOrPostCallback GetPayDetailWebCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback55;
+        private System.Threading.SendOrPostCallback GetSigCallback;
         
-        private System.Threading.SendOrPostCallback operationCallback56;
+        private System.Threading.SendOrPostCallback GetSigFromByteCallback;
         
         private System.Threading.SendOrPostCallback GetCusIDCallback;
         
@@ -342,25 +342,25 @@ namespace cyvoDex.brasatia {
         
         private GetPendingSMSCompletedEventHandler getPendingSMSCompleted;
         
-        private newGetPendingSMSCompletedEventHandler newGetPendingSMSCompleted2;
+        private newGetPendingSMSCompletedEventHandler newGetPendingSMSCompletedHandler;
         
         private UpdateSMSCreditCompletedEventHandler updateSMSCreditCompleted;
         
-        private getReportDateWiseCompletedEventHandler getReportDateWiseCompleted2;
+        private getReportDateWiseCompletedEventHandler getReportDateWiseCompletedHandler;
         
-        private getReportDateWise1CompletedEventHandler getReportDateWise1Completed2;
+        private getReportDateWise1CompletedEventHandler getReportDateWise1CompletedHandler;
         
-        private getReportMobileNumberwiseCompletedEventHandler getReportMobileNumberwiseCompleted2;
+        private getReportMobileNumberwiseCompletedEventHandler getReportMobileNumberwiseCompletedHandler;
         
-        private getReportMobileNumberwise1CompletedEventHandler getReportMobileNumberwise1Completed2;
+        private getReportMobileNumberwise1CompletedEventHandler getReportMobileNumberwise1CompletedHandler;
         
-        private getReportTextwiseCompletedEventHandler getReportTextwiseCompleted2;
+        private getReportTextwiseCompletedEventHandler getReportTextwiseCompletedHandler;
         
-        private getReportTextwise1CompletedEventHandler getReportTextwise1Completed2;
+        private getReportTextwise1CompletedEventHandler getReportTextwise1CompletedHandler;
         
-        private getReportNameWiseCompletedEventHandler getReportNameWiseCompleted2;
+        private getReportNameWiseCompletedEventHandler getReportNameWiseCompletedHandler;
         
-        private getReportNameWise1CompletedEventHandler getReportNameWise1Completed2;
+        private getReportNameWise1CompletedEventHandler getReportNameWise1CompletedHandler;
         
         private IsValidUserCompletedEventHandler isValidUserCompletedHandler;
         
