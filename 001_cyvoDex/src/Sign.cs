@@ -25,7 +25,7 @@ namespace cyvoDex
 
         }
 
-        private void PDF(string s)
+        private void Log(string s)
         {
             if (Directory.Exists(path + "LOG"))
             {
@@ -157,7 +157,7 @@ namespace cyvoDex
 
         public string[] LoadCertificateStr()
         {
-            var Listchk = new List<string>();
+            var certificates = new List<string>();
 
             X509Store certificateStore = new X509Store(StoreName.My, StoreLocation.CurrentUser);
             certificateStore.Open(OpenFlags.ReadOnly);
@@ -176,9 +176,9 @@ namespace cyvoDex
                             {
                                 Org.BouncyCastle.X509.X509CertificateParser cp = new X509CertificateParser();
                                 Org.BouncyCastle.X509.X509Certificate[] chain1 = new Org.BouncyCastle.X509.X509Certificate[] { cp.ReadCertificate(certificate.RawData) };
-                                string UANS = certificate.GetNameInfo(X509NameType.UpnName, false);
+                                string upn = certificate.GetNameInfo(X509NameType.UpnName, false);
 
-                                Listchk.Add(UANS + " -> " + certificate.Thumbprint);
+                                certificates.Add(upn + " -> " + certificate.Thumbprint);
 
                             }
                         }
@@ -189,24 +189,24 @@ namespace cyvoDex
                     }
                 }
             }
-            var arr = Listchk.ToArray();
+            var arr = certificates.ToArray();
             certificateStore.Close();
             return arr;
         }
 
         public Response checkPIN(string srNo, string pin)
         {
-            Response resp = (Response)Activator.CreateInstance(typeof(Response));
+            Response resp = new Response();
             try
             {
                 X509Store certificateStore = new X509Store(StoreName.My, StoreLocation.CurrentUser);
                 certificateStore.Open(OpenFlags.ReadOnly | OpenFlags.OpenExistingOnly);
-                PDF("checkPIN A");
+                Log("checkPIN A");
 
-                X509Certificate2Collection col1 = certificateStore.Certificates.Find(X509FindType.FindByThumbprint, srNo, false);
-                PDF("checkPIN Count=>" + col1.Count);
-                X509Certificate2 pk = null;
-                if (col1.Count == 0)
+                X509Certificate2Collection certificates = certificateStore.Certificates.Find(X509FindType.FindByThumbprint, srNo, false);
+                Log("checkPIN Count=>" + certificates.Count);
+                X509Certificate2 certificate = null;
+                if (certificates.Count == 0)
                 {
                     resp.Error_Detail = "No certificate Found";
                     resp.Result = false;
@@ -214,30 +214,28 @@ namespace cyvoDex
                 }
                 else
                 {
-                    if (col1.Count > 0)
+                    if (certificates.Count > 0)
                     {
-                        X509Certificate2Enumerator enumerator = col1.GetEnumerator();
-                        bool moveNext = enumerator.MoveNext();
-                        X509Certificate2 current2 = enumerator.Current;
-                        pk = current2;
+                        X509Certificate2Enumerator enumerator = certificates.GetEnumerator();
+                        enumerator.MoveNext();
+                        certificate = enumerator.Current;
                     }
                 }
-                PDF("checkPIN A0");
+                Log("checkPIN A0");
 
 
 
-                PDF("checkPIN A05");
-                SecureString SpinPin;
-                SpinPin = SecStringMake(pin);
+                Log("checkPIN A05");
+                SecureString securePin = SecStringMake(pin);
 
-                PDF("checkPIN A1");
-                RSACryptoServiceProvider rsaProvider = (RSACryptoServiceProvider)pk.PrivateKey;
-                PDF("checkPIN A2");
-                CspParameters csp = new CspParameters(rsaProvider.CspKeyContainerInfo.ProviderType, rsaProvider.CspKeyContainerInfo.ProviderName, rsaProvider.CspKeyContainerInfo.KeyContainerName, new CryptoKeySecurity(), SpinPin);
+                Log("checkPIN A1");
+                RSACryptoServiceProvider rsaProvider = (RSACryptoServiceProvider)certificate.PrivateKey;
+                Log("checkPIN A2");
+                CspParameters csp = new CspParameters(rsaProvider.CspKeyContainerInfo.ProviderType, rsaProvider.CspKeyContainerInfo.ProviderName, rsaProvider.CspKeyContainerInfo.KeyContainerName, new CryptoKeySecurity(), securePin);
                 try
                 {
-                    PDF("checkPIN A3");
-                    RSACryptoServiceProvider rsaProvider1 = new RSACryptoServiceProvider(csp);
+                    Log("checkPIN A3");
+                    new RSACryptoServiceProvider(csp);
                     resp.Result = true;
                 }
                 catch (Exception ex)
@@ -281,7 +279,7 @@ namespace cyvoDex
             {
                 OutFilePath = filePath;
             }
-            Response resp = (Response)Activator.CreateInstance(typeof(Response));
+            Response resp = new Response();
             if (licenseok == false)
             {
                 resp.Result = false;
@@ -440,70 +438,69 @@ namespace cyvoDex
             else
             {
                 string tempPath = path + "Temp";
-                string s1 = filePath;
-                File.Copy(s1, new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), "0", Path.GetExtension(filePath) }.StringMerger(), true);
+                File.Copy(filePath, string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), "0", Path.GetExtension(filePath)), true);
                 PdfReader pdfReader = new PdfReader(filePath);
                 int pagesCount = pdfReader.NumberOfPages;
                 pdfReader.Close();
                 pdfReader.Dispose();
-                bool proceed;
+                bool excluded;
 
                 for (int j = 0; j < pagesCount; j++)
                 {
-                    string[] strC = ExcludePageNo.Split(',');
-                    proceed = false;
-                    foreach (var key in strC)
+                    string[] excludedPages = ExcludePageNo.Split(',');
+                    excluded = false;
+                    foreach (var key in excludedPages)
                     {
                         if ((key.Trim().Length > 0) && (key.ToInt() == (j + 1)))
                         {
-                            proceed = true;
+                            excluded = true;
                             break;
                         }
                     }
-                    if (proceed == true)
+                    if (excluded == true)
                     {
                         signedPages = j + 1;
-                        File.Copy(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger(), new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath) }.StringMerger());
-                        File.Delete(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger());
+                        File.Copy(string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath)), string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath)));
+                        File.Delete(string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath)));
                     }
                     else
                     {
-                        bool chksign = false;
+                        bool skip = false;
                         switch (SignOn)
                         {
                             case "First Page":
                                 if (j != 0)
                                 {
-                                    chksign = true;
+                                    skip = true;
                                 }
 
                                 break;
                             case "Last Page":
                                 if (j + 1 != pagesCount)
                                 {
-                                    chksign = true;
+                                    skip = true;
                                 }
                                 break;
                             case "Even Pages":
-                                if (decimal.Remainder(j + decimal.One, 2) != decimal.Zero)
-                                { chksign = true; }
+                                if ((j + 1) % 2 != 0)
+                                { skip = true; }
                                 break;
                             case "Odd Pages":
-                                if (decimal.Remainder(j + decimal.One, 2) == decimal.Zero)
-                                { chksign = true; }
+                                if ((j + 1) % 2 == 0)
+                                { skip = true; }
                                 break;
                             case "Middle Pages":
                                 if (j == 0 || j + 1 == pagesCount)
                                 {
-                                    chksign = true;
+                                    skip = true;
                                 }
                                 break;
 
                         }
-                        if (!chksign)
+                        if (!skip)
                         {
-                            resp = new WSign(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger(), SignLocation, path, new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath) }.StringMerger()).SignThis(SrNo, PIN, SignOn, j + 1, Reason, Location);
-                            File.Delete(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger());
+                            resp = new WSign(string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath)), SignLocation, path, string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath))).SignThis(SrNo, PIN, SignOn, j + 1, Reason, Location);
+                            File.Delete(string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath)));
                             signedPages = j + 1;
                             if (resp.Result == false)
                             {
@@ -513,15 +510,15 @@ namespace cyvoDex
                         else
                         {
                             signedPages = j + 1;
-                            File.Copy(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger(), new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath) }.StringMerger());
-                            File.Delete(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath) }.StringMerger());
+                            File.Copy(string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath)), string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), (j + 1).ToString(), Path.GetExtension(filePath)));
+                            File.Delete(string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), j.ToString(), Path.GetExtension(filePath)));
                         }
                     }
                 }
 
                 if (resp.Result)
                 {
-                    File.Copy(new[] { tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), signedPages.ToString(), Path.GetExtension(filePath) }.StringMerger(), OutFilePath, true);
+                    File.Copy(string.Concat(tempPath, "\\", Path.GetFileNameWithoutExtension(filePath), signedPages.ToString(), Path.GetExtension(filePath)), OutFilePath, true);
                 }
 
                 resp.OutputFile = OutFilePath;
