@@ -26,7 +26,7 @@ namespace cyvoDex
         private readonly LocationTextExtractionStrategy.ITextChunkLocationStrategy tclStrat;
 
         public LocationTextExtractionStrategyWithPosition()
-            : this((LocationTextExtractionStrategy.ITextChunkLocationStrategy)new LocationTextExtractionStrategy.TextChunkLocationStrategyDefaultImp())
+            : this(new LocationTextExtractionStrategy.TextChunkLocationStrategyDefaultImp())
         {
         }
 
@@ -42,10 +42,10 @@ namespace cyvoDex
         /// </summary>
         /// <param name="str1">String to check</param>
         /// <returns></returns>
-        private bool StringContainsLineBreak(string str1)
+        private bool StringStartsWithLineBreak(string str1)
         {
             // An empty string returns false instead of indexing position 0.
-            return int.Equals(str1.Length, 0) ? false : Equals(str1[0], '\n');
+            return str1.Length > 0 && str1[0] == '\n';
         }
 
         /// <summary>
@@ -53,9 +53,9 @@ namespace cyvoDex
         /// </summary>
         /// <param name="str1">String to check</param>
         /// <returns></returns>
-        private bool Last_StringContainsLineBreak(string str1)
+        private bool StringEndsWithLineBreak(string str1)
         {
-            return int.Equals(str1.Length, 0) ? false : Equals(str1[str1.Length - 1], '\n');
+            return str1.Length > 0 && str1[str1.Length - 1] == '\n';
         }
 
         /// <summary>
@@ -93,7 +93,7 @@ namespace cyvoDex
                 baseline = baseline.TransformBy(riseOffsetTransform);
             }
 
-            LocationTextExtractionStrategy.TextChunk tc = new LocationTextExtractionStrategy.TextChunk(renderInfo.GetText().ToString(), tclStrat.CreateLocation(renderInfo, baseline));
+            LocationTextExtractionStrategy.TextChunk tc = new LocationTextExtractionStrategy.TextChunk(renderInfo.GetText(), tclStrat.CreateLocation(renderInfo, baseline));
             locationalResult.Add(tc);
         }
 
@@ -134,7 +134,7 @@ namespace cyvoDex
                     {
                         // A space is added at a word gap only when neither side of the join
                         // already has a line break there.
-                        if (!(StringContainsLineBreak(chunk.Text)) && !Last_StringContainsLineBreak(lastChunk.Text))
+                        if (!StringStartsWithLineBreak(chunk.Text) && !StringEndsWithLineBreak(lastChunk.Text))
                         {
                             s += " ";
                         }
@@ -342,7 +342,7 @@ namespace cyvoDex
 
                 if (!Directory.Exists(FilePath))
                 {
-                    DirectoryInfo dir = Directory.CreateDirectory(FilePath);
+                    Directory.CreateDirectory(FilePath);
                 }
             }
             catch (Exception ex)
@@ -356,20 +356,20 @@ namespace cyvoDex
         /// Deletes temporary file storage with subdirectory and files in specific path
         /// </summary>
         /// <param name="e"></param>
-        private void deleteTempFolder(object e)
+        private void deleteTempFolder(string folder)
         {
             try
             {
                 // Only top-level files are deleted. A subfolder makes Directory.Delete throw,
                 // which is swallowed.
-                string[] filePaths = Directory.GetFiles(System.IO.Path.GetFullPath((string)e));
+                string[] filePaths = Directory.GetFiles(System.IO.Path.GetFullPath(folder));
 
                 for (int i = 0; i < filePaths.Length; i++)
                 {
                     File.Delete(filePaths[i]);
                 }
 
-                Directory.Delete(System.IO.Path.GetFullPath((string)e));
+                Directory.Delete(System.IO.Path.GetFullPath(folder));
             }
             catch (Exception ex)
             {
@@ -391,21 +391,21 @@ namespace cyvoDex
                 try
                 {
                     //for finding text locations in a pdf
-                    PositionCollector Strategy = new PositionCollector();
+                    PositionCollector strategy = new PositionCollector();
                     //Reading pdf
                     reader = new PdfReader(filePath);
-                    string currentPageText = PdfTextExtractor.GetTextFromPage(reader, pageNumber, Strategy);
+                    PdfTextExtractor.GetTextFromPage(reader, pageNumber, strategy);
                     //Getting page size to check landscape or portrait
                     Rectangle pageSize = reader.GetPageSize(pageNumber);
                     int spaceLength = 0;
-                    bool iscontinue = false;
+                    bool found = false;
                     //Getting dynamic width of the space using blank spaces in search string
-                    foreach (PositionedText match in Strategy.Chunks)
+                    foreach (PositionedText match in strategy.Chunks)
                     {
                         //This block for if text in pdf is equals to search string
                         if (String.Equals(match.Content.Trim(), searchText.Trim()))
                         {
-                            iscontinue = true;
+                            found = true;
                             int j = 0;
                             // Each leading space of the raw chunk adds 5, and this is summed over
                             // all matching chunks: "   Sign" gives 15.
@@ -416,14 +416,14 @@ namespace cyvoDex
                             }
                         }
                     }
-                    if (!iscontinue)
+                    if (!found)
                     {
                         //This block for if text in pdf start with search string
-                        foreach (PositionedText match in Strategy.Chunks)
+                        foreach (PositionedText match in strategy.Chunks)
                         {
                             if (match.Content.Trim().StartsWith(searchText.Trim()))
                             {
-                                iscontinue = true;
+                                found = true;
                                 int j = 0;
                                 while (j < match.Content.Length && match.Content[j] == ' ')
                                 {
@@ -434,15 +434,15 @@ namespace cyvoDex
                         }
                     }
                     //This block for if dynamic width of space required
-                    IEnumerable<PositionedText> matches = Strategy.Chunks.Where(x => x.Content.Contains(searchText));
-                    var q = matches.Select(u => u.Bounds).ToList();
-                    if (q != null && q.Count > 0)
+                    IEnumerable<PositionedText> matches = strategy.Chunks.Where(x => x.Content.Contains(searchText));
+                    var boxes = matches.Select(u => u.Bounds).ToList();
+                    if (boxes != null && boxes.Count > 0)
                     {
-                        Rectangle y = q.ElementAt(0);
-                        float llf = 100.0f;
-                        float ury = 120.0f;
-                        float textWidth = 150.0f;
-                        float textHeight = 35.0f;
+                        Rectangle box = boxes.ElementAt(0);
+                        float llx = 100.0f;
+                        float lly = 120.0f;
+                        float urx = 150.0f;
+                        float ury = 35.0f;
                         // The third and fourth Rectangle values are the upper-right corner, so the
                         // box is 35 or 70 units wide and 5 high.
                         if (spaceLength > 0)
@@ -451,42 +451,42 @@ namespace cyvoDex
                             {
                                 // Landscape with spaces, Left 200, spaceLength 5: round(200 + 35.5
                                 // + 3.5) = 239, box 239 to 309 across, Bottom+35 to Bottom+40 up.
-                                llf = (float)Math.Round(y.Left + 35.5f + (float)(spaceLength * 0.7));
-                                ury = y.Bottom + 35.0f;
-                                textWidth = llf + 70.0f;
-                                textHeight = ury + 5.0f;
-                                return new Rectangle(llf, ury, textWidth, textHeight);
+                                llx = (float)Math.Round(box.Left + 35.5f + (float)(spaceLength * 0.7));
+                                lly = box.Bottom + 35.0f;
+                                urx = llx + 70.0f;
+                                ury = lly + 5.0f;
+                                return new Rectangle(llx, lly, urx, ury);
                             }
                             else
                             {
-                                llf = (float)Math.Round(y.Left + 36.0f + spaceLength);
-                                ury = y.Bottom + 82.0f;
-                                textWidth = llf + 35.0f;
-                                textHeight = ury + 5.0f;
-                                return new Rectangle(llf, ury, textWidth, textHeight);
+                                llx = (float)Math.Round(box.Left + 36.0f + spaceLength);
+                                lly = box.Bottom + 82.0f;
+                                urx = llx + 35.0f;
+                                ury = lly + 5.0f;
+                                return new Rectangle(llx, lly, urx, ury);
                             }
                         }
                         else
                         {
                             if (pageSize.Width > pageSize.Height)
                             {
-                                llf = (float)Math.Round(y.Left + 41.0f);
-                                ury = y.Bottom + 35.0f;
-                                textWidth = llf + 35.0f;
-                                textHeight = ury + 5.0f;
+                                llx = (float)Math.Round(box.Left + 41.0f);
+                                lly = box.Bottom + 35.0f;
+                                urx = llx + 35.0f;
+                                ury = lly + 5.0f;
                             }
                             else
                             {
                                 // Portrait with no spaces, Left 200, Bottom 300: box from (239,
                                 // 382) to (274, 387).
-                                llf = (float)Math.Round(y.Left + 39.0f);
-                                ury = y.Bottom + 82.0f;
-                                textWidth = llf + 35.0f;
-                                textHeight = ury + 5.0f;
+                                llx = (float)Math.Round(box.Left + 39.0f);
+                                lly = box.Bottom + 82.0f;
+                                urx = llx + 35.0f;
+                                ury = lly + 5.0f;
                             }
 
 
-                            return new Rectangle(llf, ury, textWidth, textHeight);
+                            return new Rectangle(llx, lly, urx, ury);
                         }
                     }
                 }
@@ -547,7 +547,7 @@ namespace cyvoDex
                         // This keeps the text after the first '=' up to the next ','. "CN=Foo,
                         // E=x" gives "Foo". A subject without '=' throws, and the partial array
                         // gathered so far is returned.
-                        arrResult[y - 0] = certificate.SubjectName.Name.ToString().Split('=')[1].Split(',')[0];
+                        arrResult[y] = certificate.SubjectName.Name.Split('=')[1].Split(',')[0];
                         y++;
                     }
                 }
@@ -592,14 +592,14 @@ namespace cyvoDex
         /// </summary>
         /// <param name="code"></param>
         /// <param name="isSuccess"></param>
-        private void CreateExcel(string code, int isSuccess = 0)
+        private void WriteLog(string code, int isSuccess = 0)
         {
             try
             {
 
                 if (!Directory.Exists("C:\\temp\\"))
                 {
-                    DirectoryInfo dir = Directory.CreateDirectory("C:\\temp\\");
+                    Directory.CreateDirectory("C:\\temp\\");
                 }
 
 
@@ -624,7 +624,7 @@ namespace cyvoDex
             {
                 if (!Directory.Exists(_appPath + "\\Log\\"))
                 {
-                    DirectoryInfo dir = Directory.CreateDirectory(_appPath + "\\Log\\");
+                    Directory.CreateDirectory(_appPath + "\\Log\\");
                 }
 
                 File.AppendAllText(_appPath + "\\Log\\" + DateTime.Now.ToString("yyyy-MM-dd") + ".txt", DateTime.Now.ToLongTimeString() + ": " + code + Environment.NewLine);
@@ -649,14 +649,14 @@ namespace cyvoDex
                 x509Store.Open(OpenFlags.ReadOnly);
                 // Calling this inside the try means a logging failure ends signing with its
                 // message as the error detail.
-                CreateExcel("Inside Loop Opening Store", 1);
+                WriteLog("Inside Loop Opening Store", 1);
 
                 // validOnly is false, so expired or untrusted certificates with this serial are
                 // also found.
                 X509Certificate2Collection filteredCertificates = x509Store.Certificates.Find(X509FindType.FindBySerialNumber, SrNo, false);
 
-                CreateExcel("Inside Loop Searching Serial Number" + filteredCertificates.Count.ToString(), 1);
-                X509Certificate2 _2020Box = null;
+                WriteLog("Inside Loop Searching Serial Number" + filteredCertificates.Count.ToString(), 1);
+                X509Certificate2 certificate = null;
 
                 if (filteredCertificates.Count == 0)
                 {
@@ -669,29 +669,29 @@ namespace cyvoDex
                 {
                     X509Certificate2Enumerator certEnum = filteredCertificates.GetEnumerator();
                     // Only the first certificate with the serial is used.
-                    bool isO = certEnum.MoveNext();
-                    _2020Box = certEnum.Current;
+                    certEnum.MoveNext();
+                    certificate = certEnum.Current;
                 }
 
-                CreateExcel("Inside Loop ");
-                CreateExcel("Inside Loop ");
+                WriteLog("Inside Loop ");
+                WriteLog("Inside Loop ");
                 SecureString _pass = getSecureString(PIN);
-                CreateExcel("Inside Loop ");
+                WriteLog("Inside Loop ");
                 // This cast throws when the private key is not a CSP RSA key. The outer catch then
                 // returns the exception's message as the error detail.
-                RSACryptoServiceProvider _pvtKey = (RSACryptoServiceProvider)_2020Box.PrivateKey;
-                CreateExcel("Inside Loop Key");
+                RSACryptoServiceProvider _pvtKey = (RSACryptoServiceProvider)certificate.PrivateKey;
+                WriteLog("Inside Loop Key");
                 // The PIN goes into the key container parameters as the key password. Provider,
                 // type and container are taken from the certificate's key so the same container is
                 // opened.
                 CspParameters _csp = new CspParameters(_pvtKey.CspKeyContainerInfo.ProviderType, _pvtKey.CspKeyContainerInfo.ProviderName, _pvtKey.CspKeyContainerInfo.KeyContainerName, new CryptoKeySecurity(), _pass);
                 try
                 {
-                    CreateExcel("Inside Loop Checking PIN");
+                    WriteLog("Inside Loop Checking PIN");
                     // Opening a provider on that container with the PIN acts as the PIN check. Any
                     // exception here is reported as a PIN problem, whatever its cause.
-                    RSACryptoServiceProvider _SolPri = new RSACryptoServiceProvider(_csp);
-                    CreateExcel("Inside Loop Authorized");
+                    new RSACryptoServiceProvider(_csp);
+                    WriteLog("Inside Loop Authorized");
                 }
                 catch (Exception ex2)
                 {
@@ -701,11 +701,11 @@ namespace cyvoDex
                     return _res;
                 }
 
-                string Temp = "";
-                _res.Result = SignPdf(_2020Box, this.SourceFile, ref Temp, SignOn, PageNo, Reason, Location);
+                string signError = "";
+                _res.Result = SignPdf(certificate, this.SourceFile, ref signError, SignOn, PageNo, Reason, Location);
                 if (!_res.Result)
                 {
-                    _res.Error_Detail = Temp;
+                    _res.Error_Detail = signError;
                 }
             }
             catch (Exception ex)
@@ -729,7 +729,7 @@ namespace cyvoDex
         /// <returns></returns>
         private bool SignPdf(X509Certificate2 ce, string sourceFile, ref string Result, string SignHere, int pageNumber, string Reason, string Location)
         {
-            PdfReader pdfReaded;
+            PdfReader pageCountReader;
             try
             {
                 X509CertificateParser parser = new X509CertificateParser();
@@ -739,9 +739,9 @@ namespace cyvoDex
                 IExternalSignature externalSignature = new X509Certificate2Signature(ce, "SHA-256");
                 // This reader only counts pages for the page choice below, and it is closed before
                 // the copy is made.
-                pdfReaded = new PdfReader(sourceFile);
-                int n = pdfReaded.NumberOfPages;
-                pdfReaded.Close();
+                pageCountReader = new PdfReader(sourceFile);
+                int n = pageCountReader.NumberOfPages;
+                pageCountReader.Close();
                 // CreateDirectory appends "temp\" to the full file path, so "C:\in\a.pdf" gives
                 // the folder "C:\in\a.pdftemp\" and the copy "C:\in\a.pdftemp\a.pdf".
                 string tempPath = CreateDirectory(sourceFile);
@@ -761,34 +761,34 @@ namespace cyvoDex
                         // and any earlier signatures over them, unchanged.
                         using (PdfStamper pdfStamper = PdfStamper.CreateSignature(pdfreader, fs, '\0', null, true))
                         {
-                            PdfSignatureAppearance pdfSigglobalapp = pdfStamper.SignatureAppearance;
+                            PdfSignatureAppearance appearance = pdfStamper.SignatureAppearance;
 
                             // DESCRIPTION mode draws only the signature text, with no image or
                             // name graphic.
-                            pdfSigglobalapp.RenderingMode = PdfSignatureAppearance.RenderingModes.DESCRIPTION;
+                            appearance.RenderingMode = PdfSignatureAppearance.RenderingModes.DESCRIPTION;
 
-                            pdfSigglobalapp.Acro6Layers = true;
+                            appearance.Acro6Layers = true;
 
                             // A reason of only whitespace leaves the field unset. A null reason
                             // throws and is returned as the error text.
-                            if (Reason.ToString().Trim().Length > 0)
+                            if (Reason.Trim().Length > 0)
                             {
-                                pdfSigglobalapp.Reason = Reason;
+                                appearance.Reason = Reason;
                             }
 
-                            if (Location.ToString().Trim().Length > 0)
+                            if (Location.Trim().Length > 0)
                             {
-                                pdfSigglobalapp.Location = Location;
+                                appearance.Location = Location;
                             }
 
                             // A page number of zero or less picks page 1 when SignHere is "Bottom
                             // Left" and the last page otherwise. The same expression is passed
                             // both to GetBox and as the signature page, so the box is measured on
                             // the page it is drawn on.
-                            pdfSigglobalapp.SetVisibleSignature(GetBox(SearchText, sourceFile, (int)pageNumber <= 0 ? (SignHere == "Bottom Left" ? 1 : n) : pageNumber), (int)pageNumber <= 0 ? (SignHere == "Bottom Left" ? 1 : n) : pageNumber, null);
+                            appearance.SetVisibleSignature(GetBox(SearchText, sourceFile, pageNumber <= 0 ? (SignHere == "Bottom Left" ? 1 : n) : pageNumber), pageNumber <= 0 ? (SignHere == "Bottom Left" ? 1 : n) : pageNumber, null);
                             // An estimated size of 0 lets iText size the signature. No CRL, OCSP
                             // or timestamp is added.
-                            MakeSignature.SignDetached(pdfSigglobalapp, externalSignature, chain, null, null, null, 0, CryptoStandard.CMS);
+                            MakeSignature.SignDetached(appearance, externalSignature, chain, null, null, null, 0, CryptoStandard.CMS);
                             pdfStamper.Close();
                         }
                         fs.Dispose();
