@@ -115,7 +115,7 @@ Public Class GSTFunctions2
                     Try
                         ' The parse only confirms the body is JSON. The result is discarded, and
                         ' the raw text is what goes back to the caller.
-                        Dim lv_check = Newtonsoft.Json.Linq.JToken.Parse(lv_API_WebResp)
+                        JToken.Parse(lv_API_WebResp)
                         CreateLogFile("JSON validated successfully." & vbCrLf)
                         lv_IsValidResp = True
                     Catch ex As Exception
@@ -388,7 +388,6 @@ Public Class GSTFunctions2
             If Not TypeOf (p_Cookiesdict) Is Object Then
             Else
                 Dim lv_CookieKeys As Object = p_Cookiesdict.Keys
-                Dim lv_CookieItems As Object = p_Cookiesdict.Items
                 For Each key As Object In lv_CookieKeys
                     lv_cookies.Add(New System.Net.Cookie(key.ToString, p_Cookiesdict.Item(key).ToString) With {.Domain = lv_URL.Host})
                 Next
@@ -447,7 +446,7 @@ Public Class GSTFunctions2
             If lv_response.StatusCode = HttpStatusCode.OK Then
                 lv_dataStream = lv_response.GetResponseStream()
                 lv_reader = New StreamReader(lv_dataStream)
-                p_RespJsonstr = lv_reader.ReadToEnd().ToString
+                p_RespJsonstr = lv_reader.ReadToEnd()
 
                 FetchBankList = True
                 lv_reader.Close()
@@ -500,7 +499,6 @@ Public Class GSTFunctions2
             If Not TypeOf (p_Cookiesdict) Is Object Then
             Else
                 Dim lv_CookieKeys As Object = p_Cookiesdict.Keys
-                Dim lv_CookieItems As Object = p_Cookiesdict.Items
                 For Each key As Object In lv_CookieKeys
                     lv_cookies.Add(New System.Net.Cookie(key.ToString, p_Cookiesdict.Item(key).ToString) With {.Domain = lv_URL.Host})
                 Next
@@ -556,7 +554,7 @@ Public Class GSTFunctions2
             If lv_response.StatusCode = HttpStatusCode.OK Then
                 lv_dataStream = lv_response.GetResponseStream()
                 lv_reader = New StreamReader(lv_dataStream)
-                p_RespJsonstr = lv_reader.ReadToEnd().ToString
+                p_RespJsonstr = lv_reader.ReadToEnd()
 
                 FetchRemitBankList = True
                 lv_reader.Close()
@@ -609,7 +607,6 @@ Public Class GSTFunctions2
             If Not TypeOf (p_Cookiesdict) Is Object Then
             Else
                 Dim lv_CookieKeys As Object = p_Cookiesdict.Keys
-                Dim lv_CookieItems As Object = p_Cookiesdict.Items
                 For Each key As Object In lv_CookieKeys
                     lv_cookies.Add(New System.Net.Cookie(key.ToString, p_Cookiesdict.Item(key).ToString) With {.Domain = lv_URL.Host})
                 Next
@@ -681,7 +678,7 @@ Public Class GSTFunctions2
             If lv_response.StatusCode = HttpStatusCode.OK Then
                 lv_dataStream = lv_response.GetResponseStream()
                 lv_reader = New StreamReader(lv_dataStream)
-                p_RespJsonstr = lv_reader.ReadToEnd().ToString
+                p_RespJsonstr = lv_reader.ReadToEnd()
 
                 CreateChallanOnGstPortal = True
                 lv_reader.Close()
