@@ -81,14 +81,8 @@ Public Class BusyLib
         Public bRestartable As Boolean
     End Structure
 
-    ''' <summary>
-    ''' Returns a literal that must match NETLIB_COMPATIBILITY_VER, so the two change together.
-    ''' </summary>
     Public Function GetNetLibCompatibilityVer() As Integer
-        Dim retVal As Integer
-
-        retVal = 1
-        GetNetLibCompatibilityVer = retVal
+        GetNetLibCompatibilityVer = NETLIB_COMPATIBILITY_VER
     End Function
 
     Public Const VENDOR_BRASATIA As Integer = 1
@@ -182,9 +176,9 @@ Public Class BusyLib
             graphics.ReleaseHdc(hdc)
             graphics.Dispose()
             ' Scale is relative to 96 DPI: 120 gives 125%, and 144 gives 150%.
-            Dim IntVal As Integer = CInt((dpiX / 96) * 100)
+            Dim scalePercent As Integer = CInt((dpiX / 96) * 100)
             SetThreadDpiAwarenessContext(currentMode)
-            GetScreenScale = IntVal.ToString + "%"
+            GetScreenScale = scalePercent.ToString + "%"
         Catch ex As Exception
             GetScreenScale = "N.A."
         End Try
@@ -198,9 +192,9 @@ Public Class BusyLib
         Try
             Dim currentMode As IntPtr = GetThreadDpiAwarenessContext()
             SetThreadDpiAwarenessContext(DPI_AWARENESS_CONTEXT_SYSTEM_AWARE)
-            Dim resoltn As String = My.Computer.Screen.Bounds.Width.ToString & " x " & My.Computer.Screen.Bounds.Height.ToString
+            Dim resolution As String = My.Computer.Screen.Bounds.Width.ToString & " x " & My.Computer.Screen.Bounds.Height.ToString
             SetThreadDpiAwarenessContext(currentMode)
-            getScreenResolution = resoltn
+            getScreenResolution = resolution
         Catch ex As Exception
             getScreenResolution = "N.A."
         End Try
@@ -233,19 +227,19 @@ Public Class BusyLib
                     Continue For
                 End If
 
-                Dim connectionString = If(instanceName = "MSSQLSERVER", Environment.MachineName, Environment.MachineName & "\" & instanceName)
+                Dim dataSource = If(instanceName = "MSSQLSERVER", Environment.MachineName, Environment.MachineName & "\" & instanceName)
                 ' Uses Windows authentication with a 5-second timeout, so each unreachable
                 ' instance costs about that long.
-                Dim connStr = "Data Source=" & connectionString & ";Integrated Security=True;Connect Timeout=5;"
+                Dim connStr = "Data Source=" & dataSource & ";Integrated Security=True;Connect Timeout=5;"
 
                 Try
                     Using connection As New SqlConnection(connStr)
                         connection.Open()
 
                         Using cmd As New SqlCommand("SELECT @@VERSION", connection)
-                            Dim match14 = Regex.Match(Convert.ToString(cmd.ExecuteScalar()), "Microsoft SQL Server\s+\d{4}")
-                            If match14.Success Then
-                                Dim version = match14.Value.ToString()
+                            Dim versionMatch = Regex.Match(Convert.ToString(cmd.ExecuteScalar()), "Microsoft SQL Server\s+\d{4}")
+                            If versionMatch.Success Then
+                                Dim version = versionMatch.Value
                                 ' Every match starts with the same words and ends in a four-digit
                                 ' year, so a string comparison picks the newest year, e.g. 2019
                                 ' over 2016.
@@ -818,32 +812,32 @@ Public Class BusyLib
     ''' application. The result looks like "BUSY;Brasatia;BlockEdge", with no trailing separator.
     ''' </summary>
     Public Function GetListOfDSCVendors(ByRef p_ListStr As String, ByRef p_ErrMsg As String)
-        Dim l As New VB.Collection
+        Dim vendors As New VB.Collection
         Dim Res As Boolean
         Dim cnt As Integer
         Dim i As Integer
 
-        l.Add(VENDOR_BUSY)
+        vendors.Add(VENDOR_BUSY)
 
         Res = CheckBrasatiaVendor(p_ErrMsg)
         If Res Then
-            l.Add(VENDOR_BRASATIA)
+            vendors.Add(VENDOR_BRASATIA)
         End If
 
         Res = CheckBlockEdgeVendor(p_ErrMsg)
         If Res Then
-            l.Add(VENDOR_BLOCKEDGE)
+            vendors.Add(VENDOR_BLOCKEDGE)
         End If
 
         p_ListStr = ""
-        cnt = l.Count
+        cnt = vendors.Count
         For i = 1 To cnt
-            p_ListStr = p_ListStr + DSCVendorID2Name(l(i))
-            If i <> l.Count Then
+            p_ListStr = p_ListStr + DSCVendorID2Name(vendors(i))
+            If i <> vendors.Count Then
                 p_ListStr = p_ListStr + ";"
             End If
         Next
-        l = Nothing
+        vendors = Nothing
     End Function
 
     ''' <summary>
@@ -1044,15 +1038,11 @@ Public Class BusyLib
         Dim asm As Assembly = Assembly.LoadFile(My.Application.Info.DirectoryPath & "\cyvoDexBrasatia.dll")
         Dim obj As Object
         obj = asm.CreateInstance("cyvoDex.Sign")
-        Dim resans As Object
-
         Dim objCheck As Object
-        objCheck = asm.CreateInstance("cyvoDex.Response")
 
         ' checkPIN returns an object whose Result and Error_Detail are read late-bound below.
-        resans = obj.checkPIN(p_DSCSrNo, p_DSCPin)
+        objCheck = obj.checkPIN(p_DSCSrNo, p_DSCPin)
 
-        objCheck = resans
         If objCheck.Result = False Then
             p_ErrMsg = objCheck.Error_Detail
         End If
@@ -1066,18 +1056,15 @@ Public Class BusyLib
         Dim asm As Assembly = Assembly.LoadFile(My.Application.Info.DirectoryPath & "\cyvoDexBrasatia.dll")
         Dim obj As Object
         obj = asm.CreateInstance("cyvoDex.Sign")
-        Dim resans As Object
         Dim Res As Boolean
 
         Dim objCheck As Object
-        objCheck = asm.CreateInstance("cyvoDex.Response")
 
         ' The license is checked on every signing, and an invalid license skips SignPDF entirely.
         Res = obj.checkLicense()
         If Res Then
-            resans = obj.SignPDF(p_FileName, p_OutFilePath, p_SignText, p_SignOn, p_SrNo, p_Reason, p_Location, p_PIN, p_ExcludePageNo)
+            objCheck = obj.SignPDF(p_FileName, p_OutFilePath, p_SignText, p_SignOn, p_SrNo, p_Reason, p_Location, p_PIN, p_ExcludePageNo)
 
-            objCheck = resans
             If objCheck.Result = False Then
                 p_ErrMsg = objCheck.Error_Detail
                 If DEBUG_MODE Then
