@@ -67,12 +67,12 @@ Public Class BusyLib
         ''' and sizes must match the native structure, or every later field is read at the wrong
         ''' offset.
         ''' </summary>
-        <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=256)>
+        <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=CCH_RM_MAX_APP_NAME + 1)>
         Public strAppName As String
         ''' <summary>
         ''' CCH_RM_MAX_SVC_NAME + 1, for the terminating null.
         ''' </summary>
-        <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=64)>
+        <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=CCH_RM_MAX_SVC_NAME + 1)>
         Public strServiceShortName As String
         Public ApplicationType As RM_APP_TYPE
         Public AppStatus As UInteger
