@@ -383,10 +383,9 @@ Public Class GSTFunctions2
             CreateLogFile("Got Challan bank list URL from GWS" & vbCrLf)
             lv_URL = New Uri(lv_API_URL)
 
-            ' TypeOf Nothing Is Object is False, so a Nothing dictionary skips this loop and the
-            ' request goes out with an empty Cookie header.
-            If Not TypeOf (p_Cookiesdict) Is Object Then
-            Else
+            ' A Nothing dictionary skips this loop, and the request goes out with an empty Cookie
+            ' header.
+            If p_Cookiesdict IsNot Nothing Then
                 Dim lv_CookieKeys As Object = p_Cookiesdict.Keys
                 For Each key As Object In lv_CookieKeys
                     lv_cookies.Add(New System.Net.Cookie(key.ToString, p_Cookiesdict.Item(key).ToString) With {.Domain = lv_URL.Host})
@@ -494,10 +493,9 @@ Public Class GSTFunctions2
             CreateLogFile("Got Challan Remit bank list URL from GWS" & vbCrLf)
             lv_URL = New Uri(lv_API_URL)
 
-            ' TypeOf Nothing Is Object is False, so a Nothing dictionary skips this loop and the
-            ' request goes out with an empty Cookie header.
-            If Not TypeOf (p_Cookiesdict) Is Object Then
-            Else
+            ' A Nothing dictionary skips this loop, and the request goes out with an empty Cookie
+            ' header.
+            If p_Cookiesdict IsNot Nothing Then
                 Dim lv_CookieKeys As Object = p_Cookiesdict.Keys
                 For Each key As Object In lv_CookieKeys
                     lv_cookies.Add(New System.Net.Cookie(key.ToString, p_Cookiesdict.Item(key).ToString) With {.Domain = lv_URL.Host})
@@ -602,10 +600,9 @@ Public Class GSTFunctions2
             CreateLogFile("Got Create Challan URL from GWS" & vbCrLf)
             lv_URL = New Uri(lv_API_URL)
 
-            ' TypeOf Nothing Is Object is False, so a Nothing dictionary skips this loop and the
-            ' request goes out with an empty Cookie header.
-            If Not TypeOf (p_Cookiesdict) Is Object Then
-            Else
+            ' A Nothing dictionary skips this loop, and the request goes out with an empty Cookie
+            ' header.
+            If p_Cookiesdict IsNot Nothing Then
                 Dim lv_CookieKeys As Object = p_Cookiesdict.Keys
                 For Each key As Object In lv_CookieKeys
                     lv_cookies.Add(New System.Net.Cookie(key.ToString, p_Cookiesdict.Item(key).ToString) With {.Domain = lv_URL.Host})
